@@ -1,0 +1,4 @@
+Partial Public Class clsDocText
+  Inherits System.Windows.Forms.Form
+
+End Class
