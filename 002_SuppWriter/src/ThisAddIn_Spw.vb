@@ -1,12 +1,12 @@
 Imports System.Windows
 Imports SuppWriter.PatStoryCommon
-Imports clsPatStoryW_BL
-Imports IBRAddin_BL
+Imports SuppWriter.clsPatStoryW_BL
+Imports DRALARAAddin_BL
 <Global.Microsoft.VisualStudio.Tools.Applications.Runtime.StartupObjectAttribute(0), _
  Global.System.Security.Permissions.PermissionSetAttribute(Global.System.Security.Permissions.SecurityAction.Demand, Name:="FullTrust")> _
 Public NotInheritable Class ThisAddIn_Spw
     Inherits Global.Microsoft.Office.Tools.AddInBase
-    Implements IBRAddin_BL.IIBRAddIn
+    Implements DRALARAAddin_BL.IIBRAddIn
 
     Friend WithEvents CustomTaskPanes As Global.Microsoft.Office.Tools.CustomTaskPaneCollection
     Friend WithEvents VstoSmartTags As Global.Microsoft.Office.Tools.SmartTagCollection
@@ -165,7 +165,7 @@ Public NotInheritable Class ThisAddIn_Spw
     ''' Always returns the same instance for a given window. The first call for a window stores a
     ''' new, empty info.
     ''' </summary>
-    Public Function GetCheckHilightInfo(oWin As Microsoft.Office.Interop.Word.Window) As CommonHilightRangeInfo Implements IBRAddin_BL.IIBRAddIn.GetCheckHilightInfo
+    Public Function GetCheckHilightInfo(oWin As Microsoft.Office.Interop.Word.Window) As CommonHilightRangeInfo Implements DRALARAAddin_BL.IIBRAddIn.GetCheckHilightInfo
         If m_dicHltCheck.ContainsKey(oWin) = True Then
             Return m_dicHltCheck.Item(oWin)
         Else
@@ -180,7 +180,7 @@ Public NotInheritable Class ThisAddIn_Spw
     ''' ProductID "SPZ" and False for any other. When not available, the flag keeps its previous
     ''' value.
     ''' </summary>
-    Public Function SetFunctionAvailable(ui As UserInfo) As Boolean Implements IBRAddin_BL.IIBRAddIn.SetFunctionAvailable
+    Public Function SetFunctionAvailable(ui As UserInfo) As Boolean Implements DRALARAAddin_BL.IIBRAddIn.SetFunctionAvailable
         Dim blnKM As Boolean = False
         Dim blnAvailable As Boolean = ui.Available
         If blnAvailable = True Then
@@ -197,7 +197,7 @@ Public NotInheritable Class ThisAddIn_Spw
     ''' Finds the ctrRefWordsS pane bound to the active window. cpTarget is set only when a control
     ''' is returned, and stays Nothing otherwise.
     ''' </summary>
-    Public Function GetRefWordsCtrl(ByRef cpTarget As Microsoft.Office.Tools.CustomTaskPane, Optional blnPainEnabledOnly As Boolean = True) As ctrRefWordsS Implements IBRAddin_BL.IIBRAddIn.GetRefWordsCtrl
+    Public Function GetRefWordsCtrl(ByRef cpTarget As Microsoft.Office.Tools.CustomTaskPane, Optional blnPainEnabledOnly As Boolean = True) As ctrRefWordsS Implements DRALARAAddin_BL.IIBRAddIn.GetRefWordsCtrl
         cpTarget = Nothing
         ' Expects an open document, because Word raises an error from ActiveDocument when none is
         ' open.
@@ -223,7 +223,7 @@ Public NotInheritable Class ThisAddIn_Spw
         Return Nothing
     End Function
 
-    Public Sub SetHook() Implements IBRAddin_BL.IIBRAddIn.SetHook
+    Public Sub SetHook() Implements DRALARAAddin_BL.IIBRAddIn.SetHook
         ' The guard makes repeated calls install the hook only once.
         If Me.AllowHook = False Then
             InterceptKeys.SetHook()
