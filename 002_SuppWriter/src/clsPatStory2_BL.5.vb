@@ -8,12 +8,6 @@ Partial Public Class clsPatStory2_BL
     ''' </summary>
     ''' <remarks></remarks>
     Partial Public Class ClaimDependInfo
-        ''' <summary>
-        ''' RANGE holds the cited numbers and connectors. UNIQUE looks up to eight characters ahead
-        ''' for いずれか-type or one-claim wording and is kept out of RANGE. \d also matches full-width
-        ''' digits, so numbers taken from RANGE go through ConvNarrowChar before TryParse.
-        ''' </summary>
-        Public Const CLAIM_NO_EXPLAIN_PTN As String = "(?<PARENT>(請求の範囲|請求項)(?<RANGE>第?\d+項?((または|又は|もしくは|若しくは|および|及び|あるいは|或いは|或は|,|、|，|から|[～‐－―\-]|ないし|乃至)+(請求の範囲|請求項)?第?\d+項?)*))(?<UNIQUE>(.{0,8}((いずれ|何れ)か?(の項)?|[1１一][項つ]))?)"   '引用している請求項番号の判別用パターン。()invisibleをかけたものは請求項番号に含めない。(UNIQUEの値によって一意な請求項になることを示す単語を引っ掛ける)
         Private m_lstParent As New List(Of PARENT_CLAIM_INFO)   '従属元請求項リスト
         Private m_lstClaimWord As New List(Of String)   '従属先請求項の「請求項」と判断できる文字列を格納するリスト(the Claimなど)
 

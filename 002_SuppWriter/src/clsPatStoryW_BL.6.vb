@@ -9,8 +9,6 @@ Imports NUD = SuppWriter.clsNUD
 
 Partial Public Class clsPatStoryW_BL
 
-    '半角カナの正規表現パターン
-    Public Const HALF_KANA_PTN As String = "[" + ChrW(&HFF65) + "-" + ChrW(&HFF9F) + "]"
 
     ''' <summary>
     ''' 明細書の段落番号【ｎｎｎｎ】を振り直す

@@ -397,7 +397,7 @@ Partial Public Class clsPatStory_Common_BL
         Return strAppTypeName
     End Function
 
-    Public Shared Sub ShowHelp(ByVal frmParent As Form, Optional ByVal strFile As String = "", Optional ByVal strAddURL As String = "")
+    Public Overloads Shared Sub ShowHelp(ByVal frmParent As Form, Optional ByVal strFile As String = "", Optional ByVal strAddURL As String = "")
         Dim strHelpFile As String
         Dim strHelpFullPath As String
         Dim strHelpFullPathHtml As String

@@ -6,26 +6,6 @@ Partial Public Class clsPatStory_Common_BL
 
     'パテントストーリープレミアムのアプリケーションID定数
 
-    Public Const WEB_HELP_URL_APP As String = "http://www.vendor.example/patstory/app_help.html"
-    Public Const WEB_HELP_URL_L_A As String = "http://www.vendor.example/patstory/app_help_a.html"
-    Public Const WEB_HELP_URL_L_B As String = "http://www.vendor.example/patstory/app_help_b.html"
-    Public Const WEB_HELP_URL_L_R As String = "http://www.vendor.example/patstory/app_help_r.html"
-    Public Const WEB_HELP_URL_CHK As String = "http://www.vendor.example/patstory/check_help.html"
-    Public Const WEB_HELP_URL_L_C As String = "http://www.vendor.example/patstory/check_help_c.html"
-    Public Const WEB_HELP_URL_L_G As String = "http://www.vendor.example/patstory/check_help_g.html"
-    Public Const WEB_HELP_URL_L_S As String = "http://www.vendor.example/patstory/check_help_s.html"
-    Public Const WEB_HELP_URL_L_T As String = "http://www.vendor.example/patstory/check_help_t.html"
-    Public Const WEB_HELP_URL_S_C As String = "http://www.vendor.example/patstory/check_help_super_c.html"
-    Public Const WEB_HELP_URL_RES As String = "http://www.vendor.example/patstory/res_help.html"
-    Public Const WEB_HELP_URL_P_U As String = "http://www.vendor.example/patstory/res_help_u.html"
-    Public Const WEB_HELP_URL_L_P As String = "http://www.vendor.example/patstory/res_help_p.html"
-    Public Const WEB_HELP_URL_ANA As String = "http://www.vendor.example/patstory/ana_help.html"
-    Public Const WEB_HELP_URL_L_U As String = "http://www.vendor.example/patstory/ana_help_u.html"
-    Public Const WEB_HELP_URL_L_MU As String = "http://www.vendor.example/patstory/ana_help_mu.html"
-    Public Const WEB_HELP_URL_L_UV As String = "http://www.vendor.example/patstory/ana_help_uv.html"
-    Public Const WEB_HELP_URL_P_M As String = "http://www.vendor.example/patstory/ana_help_plus_m.html"
-    Public Const WEB_HELP_URL_P_V As String = "http://www.vendor.example/patstory/ana_help_plus_v.html"
-    Public Const WEB_HELP_URL_P_MV As String = "http://www.vendor.example/patstory/ana_help_plus_mv.html"
 
     Public Shared Sub RemoveComboTextFromItem(ByVal cbo As ComboBox)
         ' Runs only for the editable DropDown style and only while Tag is set. Tag is cleared
