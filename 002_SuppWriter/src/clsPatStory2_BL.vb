@@ -568,7 +568,7 @@ Partial Public Class clsPatStory2_BL
 
 			Dim lstErr As List(Of ClaimDependErr) = m_lstErr.FindAll(Function(x) x.ClaimNo = intClaimNo)
 			'エラーが1個でもあったら処理を終了してTRUEを返す処理
-			If lstErr.Exists(Function(x) x.Type = ClaimDependErr.ERR_TYPE.NoPrecedingClaimNo) Then Return True
+			If lstErr.Exists(Function(x) x.ErrType = ClaimDependErr.CLAIM_DEPEND_ERR_TYPE.IllegalDepend) Then Return True
 
 			Dim l_lstParent As New List(Of Integer)
 			If lstParent IsNot Nothing Then l_lstParent.AddRange(lstParent)
@@ -581,7 +581,7 @@ Partial Public Class clsPatStory2_BL
 							 End Function) = True Then Return True
 
 			'エラーの請求項と係争点がある文言の組を取得
-			Dim lstClaimWordID As List(Of String) = lstErr.Where(Function(x) x.Type = ClaimDependErr.ERR_TYPE.AboveWordNotInBelowClaim).Select(Function(x) x.ItemData.ID2).ToList()
+			Dim lstClaimWordID As List(Of String) = lstErr.Where(Function(x) x.ErrType = ClaimDependErr.CLAIM_DEPEND_ERR_TYPE.NoAboveWord).Select(Function(x) x.Word).ToList()
 
 			'エラー取得の時点で、上位(先行)請求項がある場合はエラーに設定されるので、
 			'その先行請求項に既存エラーがある場合は、それ以降の請求の係争点IDのある文言のエラーは無視するための処理
@@ -594,7 +594,7 @@ Partial Public Class clsPatStory2_BL
 					Dim strAboveWordComparePttern As String = GetAboveWordComparePttern(strClaimWordID)
 					'先行請求の中に、係争点が見つかったら無視する処理
 					If m_lstClaimDependInfo.Exists(Function(x As ClaimDependInfo) As Boolean
-													   Dim lstWkAboveInfo As List(Of PSItemData) = x.AboveInfo(pc, strAboveWordComparePttern)
+													   Dim lstWkAboveInfo As List(Of AboveWord) = x.AboveInfo(pc, strAboveWordComparePttern)
 													   If lstWkAboveInfo.Count > 0 Then Return True
 													   Return False
 												   End Function) = True Then
@@ -608,7 +608,7 @@ Partial Public Class clsPatStory2_BL
 
 			'エラーの中に違う請求項の中に係争点がある場合がある場合は、ある場合はエラーを消す処理
 			blnRet = lstErr.Exists(Function(x As ClaimDependErr) As Boolean
-									   Dim lstWkAboveInfo As List(Of PSItemData) = x.ItemDataList
+									   Dim lstWkAboveInfo As List(Of Integer) = x.ErrParentList
 									   If lstWkAboveInfo.Count > 0 Then Return True
 									   Return False
 								   End Function)
@@ -616,7 +616,7 @@ Partial Public Class clsPatStory2_BL
 			If blnRet = True Then Return True
 			'エラーに上位表記が抜けている場合は表示する
 			If blnCheckNoAbovePrefix = True Then
-				Return lstErr.Exists(Function(x) x.Type = ClaimDependErr.ERR_TYPE.AboveWordNotFoundInAboveClaim)
+				Return lstErr.Exists(Function(x) x.ErrType = ClaimDependErr.CLAIM_DEPEND_ERR_TYPE.NoAbovePrefix)
 			End If
 			Return False
 		End Function
@@ -629,13 +629,13 @@ Partial Public Class clsPatStory2_BL
 			' ascending order.
 			If cdi Is Nothing Then Return New List(Of Integer)
 
-			Return cdi.ParentList.Where(Function(x) x.Err = False AndAlso x.IsAllAncestorsExist And blnRequireAllAncestry = False).OrderBy(Function(x) x.ClaimNo).Select(Function(x) x.ClaimNo).ToList
+			Return cdi.ParentList.Where(Function(x) m_lstClaimDependInfo.Exists(Function(c) c.ClaimNo = x.ClaimNo AndAlso Not c.IsError) And blnRequireAllAncestry = False).OrderBy(Function(x) x.ClaimNo).Select(Function(x) x.ClaimNo).ToList
 		End Function
 
 		Public Function GetChildList(ByVal intClaimNo As Integer) As List(Of Integer)
 
 			'子請求項取得
-			Return m_lstClaimDependInfo.Where(Function(x) x.Err = False AndAlso x.AncestorList.Contains(intClaimNo)).OrderBy(Function(x) x.ClaimNo).Select(Function(x) x.ClaimNo).Distinct.ToList
+			Return m_lstClaimDependInfo.Where(Function(x) x.IsError = False AndAlso x.IsDependOn(intClaimNo)).OrderBy(Function(x) x.ClaimNo).Select(Function(x) x.ClaimNo).Distinct.ToList
 
 		End Function
 
