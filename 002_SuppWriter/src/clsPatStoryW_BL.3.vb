@@ -68,7 +68,7 @@ Partial Public Class clsPatStoryW_BL
 
             '置換するワードとタグを除去したテキスト
             '一番目に書き出されたワードのKey:置換対象のワード, Value:タグを除去したテキスト
-            Dim enumSign = (lstSign.Select(Function(s) New KeyValuePair(Of String, String)(s.Text, s.ColorRemoveOtherTagText)).Distinct())
+            Dim enumSign = (lstSign.Select(Function(s) New KeyValuePair(Of String, String)(s.Word, s.Sign)).Distinct())
 
             '長いもの順
             enumSign = enumSign.OrderByDescending(Function(kv) kv.Key.Length)

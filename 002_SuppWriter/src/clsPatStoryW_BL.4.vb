@@ -359,7 +359,7 @@ Partial Public Class clsPatStoryW_BL
         If objCWInfo Is Nothing Then Return strExcept
 
         Dim rows2 = From dr As DataRow In objCWInfo.dtExcept.Rows
-                    Where UCase(dr.Item(ClaimWordsInfo.COL_EXCEPT_METHOD)) <> ClaimWordsInfo.EXCEPT_TYPE.Num
+                    Where UCase(dr.Item(KEY_EXCEPT_TYPE)) <> ClaimWordsInfo.EXCEPT_TYPE.Num
         Dim arrRows2() As DataRow = rows2.ToArray()
 
         Dim strExcept0 As String = clsPatStory_DocCommon.GetExceptWordPtn(arrRows2, ClaimWordsInfo.EXCEPT_TYPE.Equal)
@@ -402,7 +402,7 @@ Partial Public Class clsPatStoryW_BL
         If objCWInfo Is Nothing Then Return strExcept
 
         Dim rows2 = From dr As DataRow In objCWInfo.dtExcept.Rows
-                    Where UCase(dr.Item(ClaimWordsInfo.COL_EXCEPT_METHOD)) = ClaimWordsInfo.EXCEPT_TYPE.Num
+                    Where UCase(dr.Item(KEY_EXCEPT_TYPE)) = ClaimWordsInfo.EXCEPT_TYPE.Num
 
         Dim arrRows2() As DataRow = rows2.ToArray()
         Dim strExcept0 As String = clsPatStory_DocCommon.GetExceptWordPtn(arrRows2, ClaimWordsInfo.EXCEPT_TYPE.Equal)

@@ -417,8 +417,8 @@ Partial Public Class clsPatStory_Common_BL
                 Exit Sub
         End Select
 
-        ' Help files are expected in m_strWorkFolder.
-        strHelpFullPath = IO.Path.Combine(m_strWorkFolder, strHelpFile)
+        ' Help files are expected in the add-in's own folder.
+        strHelpFullPath = IO.Path.Combine(clsUtil.GetBasePath(), strHelpFile)
 
         If (strFile = "") Then
             Help.ShowHelp(frmParent, strHelpFullPath, HelpNavigator.Topic)

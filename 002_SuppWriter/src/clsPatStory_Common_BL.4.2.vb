@@ -279,6 +279,13 @@ Partial Public Class clsPatStory_Common_BL
             Return pds
         End Function
 
+        ''' <summary>
+        ''' True when no image in lstImg shows this sign.
+        ''' </summary>
+        Public Function IsDeleteSign(ByVal lstImg As List(Of PatentDocImage)) As Boolean
+            Return Not lstImg.Exists(Function(img) img.FigureSignInfoList.Exists(Function(fsi) fsi.Sign = m_strSign))
+        End Function
+
 #Region "イベント"
         ''' <summary>前景色プロパティの値が変わったときに発生する</summary>
         Public Event ForeColorChanged(ByVal sender As Object, ByVal e As EventArgs)

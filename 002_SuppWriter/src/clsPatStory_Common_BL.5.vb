@@ -380,6 +380,33 @@ Partial Public Class clsPatStory_Common_BL
     End Function
 
     ''' <summary>
+    ''' The wrap width (aee) of RemoveIntervalNewLine; aef keeps line lengths near it, the same
+    ''' range as its near-width case (width - 3 to width + 7).
+    ''' </summary>
+    Friend Class bj
+        Public aee As Integer
+
+        Public Function aef(ByVal kv As KeyValuePair(Of Integer, Integer)) As Boolean
+            Return kv.Key >= aee - 3 AndAlso kv.Key < aee + 8
+        End Function
+    End Class
+
+    ''' <summary>Line count of a (length, count) pair.</summary>
+    Private Shared Function kp(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
+        Return kv.Value
+    End Function
+
+    ''' <summary>Line length of a (length, count) pair.</summary>
+    Private Shared Function kq(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
+        Return kv.Key
+    End Function
+
+    ''' <summary>Line count of a (length, count) pair.</summary>
+    Private Shared Function kr(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
+        Return kv.Value
+    End Function
+
+    ''' <summary>
     ''' Delete the erroneous line feed (paper issue converted)
     ''' </summary>
     ''' <param name="strText">text string</param>

@@ -7,6 +7,12 @@ Partial Public Class clsPatStory_Common_BL
 
     '要素のDataTableの列名定数
 
+    ''' <summary>
+    ''' GetEWordsAfterOrdinalNo strips except words shorter than this (one character) from the end
+    ''' of a word.
+    ''' </summary>
+    Private Const WORD_MAX_LEN As Integer = 2
+
     'DB保存時にエスケープするブラケット文字列
 
     ''' <summary>
@@ -405,7 +411,7 @@ Partial Public Class clsPatStory_Common_BL
                 If strFollowText <> "" Then
 
                     '同じ単位と前置文字列の組合せが未登録の場合
-                    If Not lstResult.Exists(Function(uti) New UnitTextInfo(strUnit, strFollowText).Equals(uti)) Then
+                    If Not lstResult.Exists(Function(uti) uti.Unit = strUnit AndAlso uti.Value = strFollowText) Then
                         ' Mid is 1-based, so the 0-based Index needs +1. Index refers to the
                         ' marked-up strText that mc was taken from.
                         strMainText = Mid(strText, mMain.Index + 1)

@@ -501,6 +501,15 @@ Partial Public Class clsPatStory_Common_BL
             End Get
         End Property
 
+        ''' <summary>
+        ''' 受持語句を取得 (dtAccept)
+        ''' </summary>
+        Default Public ReadOnly Property Item(ByVal blnAddProgrammedWord As Boolean) As DataTable
+            Get
+                Return dtAccept(blnAddProgrammedWord)
+            End Get
+        End Property
+
         '' ''' <summary>
         '' ''' 単位を取得
         '' ''' </summary>
@@ -709,13 +718,13 @@ Partial Public Class clsPatStory_Common_BL
         Public Function GetExceptTypeName(ByVal strType As String) As String
             ' Unknown types give an empty string, as unknown names do in GetExceptTypeByName.
             Select Case strType
-                Case ExceptType.EXCEPT_TYPE_EQUAL
+                Case CStr(EXCEPT_TYPE.Equal)
                     Return EXCEPT_TYPE_EQUAL
-                Case ExceptType.EXCEPT_TYPE_START
+                Case CStr(EXCEPT_TYPE.Start)
                     Return EXCEPT_TYPE_START
-                Case ExceptType.EXCEPT_TYPE_FINISH
+                Case CStr(EXCEPT_TYPE.Finish)
                     Return EXCEPT_TYPE_FINISH
-                Case ExceptType.EXCEPT_TYPE_INCLUDE
+                Case CStr(EXCEPT_TYPE.Include)
                     Return EXCEPT_TYPE_INCLUDE
                 Case Else
                     Return ""
@@ -733,13 +742,13 @@ Partial Public Class clsPatStory_Common_BL
         Public Shared Function GetExceptTypeByName(ByVal strName As String) As String
             Select Case strName
                 Case EXCEPT_TYPE_EQUAL
-                    Return ExceptType.EXCEPT_TYPE_EQUAL
+                    Return CStr(EXCEPT_TYPE.Equal)
                 Case EXCEPT_TYPE_START
-                    Return ExceptType.EXCEPT_TYPE_START
+                    Return CStr(EXCEPT_TYPE.Start)
                 Case EXCEPT_TYPE_FINISH
-                    Return ExceptType.EXCEPT_TYPE_FINISH
+                    Return CStr(EXCEPT_TYPE.Finish)
                 Case EXCEPT_TYPE_INCLUDE
-                    Return ExceptType.EXCEPT_TYPE_INCLUDE
+                    Return CStr(EXCEPT_TYPE.Include)
                 Case Else
                     Return ""
             End Select

@@ -31,6 +31,7 @@ Partial Public Class clsPatStory_Common_BL
             Start
             Finish
             Include
+            Num
         End Enum
 
         '----------------------------------------------------------------------
@@ -115,7 +116,7 @@ Partial Public Class clsPatStory_Common_BL
             Dim strEachAcceptWord As String
 
             lstRet = (From r As DataRow In m_dtAccept.Rows _
-                        Select "" & r.Item(KEY_WORD) _
+                        Select CStr("" & r.Item(KEY_WORD)) _
                         ).ToList
             ' Longer words go first so that, in the joined alternation, a longer word wins over a
             ' shorter word it starts with, e.g. "前記" is tried before "前". Distinct then drops
@@ -150,7 +151,7 @@ Partial Public Class clsPatStory_Common_BL
             lstRet = (From r As DataRow In m_dtExcept.Rows _
                             Where clsUtil.ConvStrToBln("" & r.Item(KEY_USE)) AndAlso _
                                 r.Item(KEY_EXCEPT_TYPE) = CStr(EXCEPT_TYPE.Start) _
-                            Select "" & r.Item(KEY_WORD) _
+                            Select CStr("" & r.Item(KEY_WORD)) _
                             ).ToList
             ' Same ordering as the accept pattern: longest first so "当該" is tried before "該", then
             ' duplicates removed.
@@ -582,16 +583,18 @@ Partial Public Class clsPatStory_Common_BL
 
         Private m_strXML As String
         Private m_dtFiles As DataTable
+        Private m_strProductID As String
 
         '----------------------------------------------------------------------
         ' 用途: コンストラクタ
         '----------------------------------------------------------------------
-        Public Sub New()
+        Public Sub New(Optional ByVal strProductID As String = "")
 
             Dim ds As New DataSet
             Dim strFile As String
             Dim drFile As DataRow
 
+            m_strProductID = strProductID
             Try
                 m_strXML = Path.Combine(GetLocalAppPath(""), RECENT_FILE_XML)
 
