@@ -219,9 +219,9 @@ Partial Public Class clsPatStoryW_BL
                         ' anchor, and the new section goes right after it. Example: for SUMMARY
                         ' when only APPLICATION and CLAIM exist, the anchor is CLAIM.
                         strReplaceID = (From aRng As ItemRangeInfo In m_lstDocRng
-                                             Where lstExistID.IndexOf(aRng.DocID) >= 0
+                                             Where lstExistID.IndexOf(aRng.ID) >= 0
                                              Order By aRng.TextRange.Start Descending
-                                             Select aRng.DocID).FirstOrDefault
+                                             Select aRng.ID).FirstOrDefault
                     End If
 
                     Dim strNewText As String = GetDocTemplete(strDocID, blnAppTitleOnly, typTJ)
@@ -282,7 +282,7 @@ Partial Public Class clsPatStoryW_BL
                         Dim intCRngE As Integer = 0
 
                         If m_lstDocRng.Count > 0 Then
-                            objRepRng = m_lstDocRng.Find(Function(aRng As ItemRangeInfo) aRng.DocID = strReplaceID)
+                            objRepRng = m_lstDocRng.Find(Function(aRng As ItemRangeInfo) aRng.ID = strReplaceID)
                             If objRepRng Is Nothing Then
                                 objRepRng = m_lstDocRng(m_lstDocRng.Count - 1)
                             End If
@@ -425,11 +425,11 @@ Partial Public Class clsPatStoryW_BL
         ''' <remarks></remarks>
         Private Function GetItemRange(ByVal lst As List(Of ItemRangeInfo), ByVal strID As String,
             ByVal typ As ItemRangeInfo.RANGE_TYPE, Optional ByVal intLastEnd As Integer = -1) As Word.Range
-            ' Returns the first entry with a matching RangeID whose name ends at or after
+            ' Returns the first entry with a matching ID whose name ends at or after
             ' intLastEnd. The default of -1 accepts any entry. Any type other than Name or Text
             ' returns the whole item range.
             Dim objRng As ItemRangeInfo = lst.Find(
-                Function(aObj As ItemRangeInfo) aObj.RangeID = strID AndAlso aObj.NameRange.End >= intLastEnd)
+                Function(aObj As ItemRangeInfo) aObj.ID = strID AndAlso aObj.NameRange.End >= intLastEnd)
             If objRng Is Nothing Then
                 Return Nothing
             End If
@@ -442,6 +442,15 @@ Partial Public Class clsPatStoryW_BL
             End Select
 
             Return objRng.ItemRange
+        End Function
+
+        ''' <summary>
+        ''' A SPECIFICATION keyword row of item strID for this kind of document; a blank IS_TOKKYO
+        ''' serves both kinds.
+        ''' </summary>
+        Private Shared Function IsItemNameRow(ByVal dr As DataRow, ByVal strID As String, ByVal blnIsTokkyo As Boolean) As Boolean
+            Return "" & dr("DOC_ID") = "SPECIFICATION" AndAlso "" & dr("ID") = strID AndAlso
+                ("" & dr("IS_TOKKYO") = "" OrElse "" & dr("IS_TOKKYO") = clsUtil.ConvBlnToStr(blnIsTokkyo))
         End Function
 
         ''' <summary>
@@ -522,7 +531,7 @@ Partial Public Class clsPatStoryW_BL
                             If strPrevID = "PATENT_NAME" Then
                                 strPrevID = "TITLE"
                             End If
-                            objINfo = lstRng.Find(Function(aObj As ItemRangeInfo) aObj.RangeID = strPrevID)
+                            objINfo = lstRng.Find(Function(aObj As ItemRangeInfo) aObj.ID = strPrevID)
 
                             If objINfo Is Nothing = False Then
                                 '直前ｱｲﾃﾑが見つかった場合

@@ -550,9 +550,9 @@ CONTINUE_FOR:
                     ' One sign text may yield several signs. Each enabled sign gets its own entry,
                     ' and an entry with the same name and sign only adds to the count.
                     Dim li As New clsPatStory_DocCommon.ListSignData(strSign & "　ダミー", vbLf, "　", False)
-                    For Each si As clsPatStory_DocCommon.SignData In li.List.Where(Function(p) p.Enabled)
+                    For Each si As clsPatStory_DocCommon.SignData In li.List.Where(Function(p) Not p.Err)
                         Dim wd As New DocWordData(strName, sgn.Count, si.Sign)
-                        Dim dw As DocWordData = lst.Find(Function(pd) pd.Name = wd.Name AndAlso
+                        Dim dw As DocWordData = lst.Find(Function(pd) pd.Word = wd.Word AndAlso
                                                                       pd.Sign = wd.Sign)
                         If dw Is Nothing Then
                             lst.Add(wd)
@@ -573,7 +573,7 @@ CONTINUE_FOR:
                         AddSignName(lstSignNameInfo, ps.DocID, strSign, strName, strSign)
                         Dim wd As New DocWordData(strName, sgn.Count, strSign)
 
-                        Dim dw As DocWordData = lst.Find(Function(pd) pd.Name = wd.Name AndAlso
+                        Dim dw As DocWordData = lst.Find(Function(pd) pd.Word = wd.Word AndAlso
                                                                       pd.Sign = wd.Sign)
                         If dw Is Nothing Then
                             lst.Add(wd)

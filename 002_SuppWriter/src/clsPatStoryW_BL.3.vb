@@ -503,7 +503,7 @@ Partial Public Class clsPatStoryW_BL
         Dim lstApp = drTarget.AppItemRangeList
 
         '指定アイテムが既にある場合
-        Dim iriApp = lstApp.Find(Function(iri) (iri.ItemID = strApplyType))
+        Dim iriApp = lstApp.Find(Function(iri) (iri.ID = strApplyType))
 
         Dim strInsert As String = strText
         Dim rngAppend As Word.Range = Nothing
@@ -521,7 +521,7 @@ Partial Public Class clsPatStoryW_BL
                     Dim strForward = lstItemID(idxForward)
 
                     '同じタイプがある場合
-                    Dim iriExist = lstApp.Find(Function(iri) (iri.ItemID = strForward))
+                    Dim iriExist = lstApp.Find(Function(iri) (iri.ID = strForward))
                     If iriExist IsNot Nothing Then
                         rngForward = iriExist.ItemRange
                         Exit For

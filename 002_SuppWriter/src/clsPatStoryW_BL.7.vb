@@ -19,10 +19,10 @@ Partial Public Class clsPatStoryW_BL
         Dim flds As List(Of Word.Range) = New List(Of Word.Range)
         ' Embedded objects held in EMBED fields are counted through their result ranges and merged
         ' with the shapes.
-        flds.AddRange((From fld As Word.Field In oDoc.Fields.Cast(Of Object)() Where fld.Type = Word.WdFieldType.wdFieldEmbed).Select(Function(fld) fld.Result))
+        flds.AddRange((From fld As Word.Field In oDoc.Fields.Cast(Of Word.Field)() Where fld.Type = Word.WdFieldType.wdFieldEmbed).Select(Function(fld) fld.Result))
         Dim allShapes =
-            (From shp As Word.Shape In oDoc.Shapes.Cast(Of Object)() Where IsValidShape(shp)).Select(Function(shp) shp.Range).Union(flds, New RangeComparer(0))
-        Dim tbls = From tbl As Word.Table In oDoc.Tables.Cast(Of Object)()
+            (From shp As Word.Shape In oDoc.Shapes.Cast(Of Word.Shape)() Where IsValidShape(shp)).Select(Function(shp) shp.Anchor).Union(flds, New RangeComparer(0))
+        Dim tbls = From tbl As Word.Table In oDoc.Tables.Cast(Of Word.Table)()
         ' Tables are not filtered for tracked deletions, so any table returns True.
         If tbls.Count > 0 Then
             Return True
@@ -61,7 +61,7 @@ Partial Public Class clsPatStoryW_BL
     End Function
     Public Shared Function ValidDocumentShapeList(oDoc As Word.Document) As List(Of Word.Shape)
         Dim allShps As List(Of Word.Shape) = New List(Of Word.Shape)
-        allShps.AddRange((From shp As Word.Shape In oDoc.Shapes.Cast(Of Object)() Where IsValidShape(shp)))
+        allShps.AddRange((From shp As Word.Shape In oDoc.Shapes.Cast(Of Word.Shape)() Where IsValidShape(shp)))
         Return allShps
     End Function
 
