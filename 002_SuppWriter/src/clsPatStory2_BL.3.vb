@@ -17,7 +17,7 @@ Partial Public Class clsPatStory2_BL
             Dim lstClaimDependInfo1Next As New List(Of ClaimDependInfo)
             Dim lstAllAboveWord As New List(Of AboveWord)
 
-            Dim lstClaim As List(Of PSItemData) = (From n As PSItemData In clm.ClaimList Where n.IsNumericNo Order By n.Number).ToList()
+            Dim lstClaim As List(Of PSItemData) = (From n As PSItemData In clm.ClaimList Where n.ItemType = PSItemData.TYPE_ITEM_CLAIM Order By n.Number).ToList()
 
             ' 先頭からカテゴリーを取得
             Dim wcInfo As New ClaimWordsInfo(True)

@@ -387,7 +387,7 @@ Partial Public Class clsPatStory2_BL
             Dim cdInfo As New ClaimData(strKomokuText, True, Nothing)
             ' Only level-1 entries are items; they are sorted by number so that the search by
             ' number and the warnings follow item order.
-            Dim lstKomoku As List(Of PSItemData) = cdInfo.ClaimList.Where(Function(c) c.IsNumericNo).OrderBy(Function(c) c.Number).ToList
+            Dim lstKomoku As List(Of PSItemData) = cdInfo.ClaimList.Where(Function(c) c.Level = 1).OrderBy(Function(c) c.Number).ToList
             Dim lstVarianceInfo As New List(Of ClaimDependInfo)
             Dim lstTotalErr As New List(Of ClaimDependErr)
             Dim objCWInfo As clsPatStory_Common_BL.ClaimWordsInfo = New clsPatStory_Common_BL.ClaimWordsInfo(True)
