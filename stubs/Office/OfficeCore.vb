@@ -1,0 +1,34 @@
+' Stand-in for the few members of Microsoft Office's shared library (office.dll,
+' Microsoft.Office.Core) that the add-in uses: the task pane dock enums and CustomXMLParts.
+Namespace Microsoft.Office.Core
+
+    Public Enum MsoCTPDockPosition
+        msoCTPDockPositionLeft = 0
+        msoCTPDockPositionTop = 1
+        msoCTPDockPositionRight = 2
+        msoCTPDockPositionBottom = 3
+        msoCTPDockPositionFloating = 4
+    End Enum
+
+    Public Enum MsoCTPDockPositionRestrict
+        msoCTPDockPositionRestrictNone = 0
+        msoCTPDockPositionRestrictNoChange = 1
+        msoCTPDockPositionRestrictNoHorizontal = 2
+        msoCTPDockPositionRestrictNoVertical = 3
+    End Enum
+
+    ''' <summary>The custom XML parts of a document; a plain-text document holds none.</summary>
+    Public Class CustomXMLParts
+        Implements IEnumerable
+        Private ReadOnly m_lst As New List(Of Object)
+        Public ReadOnly Property Count As Integer
+            Get
+                Return m_lst.Count
+            End Get
+        End Property
+        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Return m_lst.GetEnumerator()
+        End Function
+    End Class
+
+End Namespace
