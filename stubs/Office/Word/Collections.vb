@@ -166,7 +166,9 @@ Namespace Microsoft.Office.Interop.Word
         Inherits WordCollection(Of InlineShape)
     End Class
 
+    ''' <summary>An inline shape (a Shape here too, so that TypeOf tests between the two compile as in Word).</summary>
     Public Class InlineShape
+        Inherits Shape
         Public Property Range As Range
         Public Property Type As WdInlineShapeType
         Public ReadOnly Property LinkFormat As New LinkFormat()
