@@ -29,7 +29,7 @@ Namespace Microsoft.Office.Interop.Word
         Private ReadOnly m_sel As Selection
         Private ReadOnly m_view As New View()
         Private ReadOnly m_pane As Pane
-        Private ReadOnly m_rtb As New RichTextBox()
+        Private ReadOnly m_rtb As New DocBox()
         ''' <summary>The real window; created with the Window, shown by whoever hosts it.</summary>
         Public ReadOnly Property Form As New Form()
         ''' <summary>Docked at the top of Form, for the ribbon.</summary>
@@ -41,6 +41,8 @@ Namespace Microsoft.Office.Interop.Word
         Private m_busy As Boolean
         Private m_pending As Boolean
         Private m_closing As Boolean
+        ''' <summary>The document changed since the text box was last filled.</summary>
+        Private m_stale As Boolean = True
 
         Friend Sub New(app As Application, doc As Document)
             m_app = app
@@ -52,7 +54,7 @@ Namespace Microsoft.Office.Interop.Word
             m_rtb.HideSelection = False
             m_rtb.DetectUrls = False
             m_rtb.WordWrap = True
-            m_rtb.Font = New System.Drawing.Font(System.Drawing.FontFamily.GenericSansSerif, 11.0!)
+            m_rtb.Font = New System.Drawing.Font(JapaneseFont(), 11.0!)
             RibbonHost.Dock = DockStyle.Top
             RibbonHost.AutoSize = True
             RibbonHost.AutoSizeMode = AutoSizeMode.GrowAndShrink
@@ -71,6 +73,18 @@ Namespace Microsoft.Office.Interop.Word
             AddHandler Form.Activated, Sub() m_app.SetActiveWindow(Me)
             AddHandler Form.FormClosing, AddressOf OnFormClosing
         End Sub
+
+        ''' <summary>The first installed font family of a few that hold Japanese (half-width kana too).</summary>
+        Private Shared Function JapaneseFont() As System.Drawing.FontFamily
+            Dim names As String() = {"MS Gothic", "Yu Gothic", "Noto Sans CJK JP", "IPAGothic", "TakaoGothic", "VL Gothic", "Droid Sans Fallback"}
+            Using fonts As New System.Drawing.Text.InstalledFontCollection()
+                For Each strName As String In names
+                    Dim fam = fonts.Families.FirstOrDefault(Function(f) f.Name = strName)
+                    If fam IsNot Nothing Then Return fam
+                Next
+            End Using
+            Return System.Drawing.FontFamily.GenericSansSerif
+        End Function
 
         Public ReadOnly Property Handle As IntPtr
             Get
@@ -195,6 +209,7 @@ Namespace Microsoft.Office.Interop.Word
         End Sub
 
         Private Sub OnDocChanged(sender As Object, e As EventArgs)
+            m_stale = True
             If m_pending OrElse Not Form.IsHandleCreated OrElse Not m_app.ScreenUpdating Then Exit Sub
             m_pending = True
             Form.BeginInvoke(New MethodInvoker(AddressOf RefreshView))
@@ -211,9 +226,8 @@ Namespace Microsoft.Office.Interop.Word
                     m_rtb.Text = strText
                     m_shown = strText
                 End If
-                m_rtb.SelectAll()
-                m_rtb.SelectionBackColor = m_rtb.BackColor
-                m_rtb.SelectionColor = m_rtb.ForeColor
+                m_stale = False
+                m_rtb.Backs.Clear()
                 Dim fmt As List(Of CharFormat) = m_doc.m_fmt
                 Dim i As Integer = 0
                 While i < m_shown.Length
@@ -221,34 +235,39 @@ Namespace Microsoft.Office.Interop.Word
                     While j < m_shown.Length AndAlso fmt(j).Equals(fmt(i))
                         j += 1
                     End While
-                    If Not fmt(i).Equals(CharFormat.Plain) Then
-                        m_rtb.Select(i, j - i)
-                        m_rtb.SelectionBackColor = BackColorOf(fmt(i))
-                        m_rtb.SelectionColor = ColorOfIndex(fmt(i).FontColor, m_rtb.ForeColor)
+                    Dim back As System.Drawing.Color = BackColorOf(fmt(i))
+                    If Not back.IsEmpty OrElse fmt(i).FontColor <> WdColorIndex.wdAuto Then
+                        m_rtb.Backs.Add(Tuple.Create(i, j - i, If(back.IsEmpty, m_rtb.BackColor, back), ColorOfIndex(fmt(i).FontColor, m_rtb.ForeColor)))
                     End If
                     i = j
                 End While
                 ShowSelection()
+                m_rtb.Invalidate()
             Finally
                 m_busy = False
             End Try
         End Sub
 
+        ''' <summary>The text as shown, one character for each of the document's: paragraph marks and line
+        ''' breaks as line feeds, a tab as a wide space (some text boxes measure what follows a tab wrongly).</summary>
         Private Function DisplayText() As String
             Dim a As Char() = m_doc.GetText(0, m_doc.Length).ToCharArray()
             For k As Integer = 0 To a.Length - 1
                 If a(k) = vbCr OrElse a(k) = ChrW(11) Then
                     a(k) = ControlChars.Lf
-                ElseIf AscW(a(k)) < 32 AndAlso a(k) <> vbTab Then
+                ElseIf a(k) = vbTab Then
+                    a(k) = "　"c
+                ElseIf AscW(a(k)) < 32 Then
                     a(k) = " "c
                 End If
             Next
             Return New String(a)
         End Function
 
-        Private Function BackColorOf(f As CharFormat) As System.Drawing.Color
-            If f.Highlight <> WdColorIndex.wdNoHighlight Then Return ColorOfIndex(f.Highlight, m_rtb.BackColor)
-            If f.Shading = WdColor.wdColorAutomatic OrElse f.Shading = WdColor.wdUndefined Then Return m_rtb.BackColor
+        ''' <summary>The highlight, else the shading, of a character; Empty for none.</summary>
+        Private Shared Function BackColorOf(f As CharFormat) As System.Drawing.Color
+            If f.Highlight <> WdColorIndex.wdNoHighlight Then Return ColorOfIndex(f.Highlight, System.Drawing.Color.Empty)
+            If f.Shading = WdColor.wdColorAutomatic OrElse f.Shading = WdColor.wdUndefined Then Return System.Drawing.Color.Empty
             Dim v As Integer = f.Shading
             Return System.Drawing.Color.FromArgb(v And &HFF, (v >> 8) And &HFF, (v >> 16) And &HFF)
         End Function
@@ -260,9 +279,13 @@ Namespace Microsoft.Office.Interop.Word
             Return System.Drawing.Color.FromName(s_palette(idx))
         End Function
 
-        ''' <summary>The person moved the caret or the selection in the text box.</summary>
+        ''' <summary>
+        ''' The person moved the caret or the selection in the text box. Read again once the events
+        ''' are handled, as some text boxes tell of a new start before its length is set.
+        ''' </summary>
         Private Sub OnUserSelect(sender As Object, e As EventArgs)
-            If m_busy Then Exit Sub
+            If m_busy OrElse m_stale Then Exit Sub
+            If sender IsNot Nothing AndAlso m_rtb.IsHandleCreated Then m_rtb.BeginInvoke(New EventHandler(AddressOf OnUserSelect), Nothing, EventArgs.Empty)
             m_busy = True
             Try
                 m_sel.SetRange(m_rtb.SelectionStart, m_rtb.SelectionStart + m_rtb.SelectionLength)
@@ -310,6 +333,40 @@ Namespace Microsoft.Office.Interop.Word
             Form.Dispose()
         End Sub
 #End Region
+
+        ''' <summary>The text box; it paints the coloured characters itself (not every text box can colour them).</summary>
+        Private Class DocBox
+            Inherits RichTextBox
+            ''' <summary>Runs of coloured characters: start, length, background, font colour.</summary>
+            Friend ReadOnly Backs As New List(Of Tuple(Of Integer, Integer, System.Drawing.Color, System.Drawing.Color))
+
+            Protected Overrides Sub WndProc(ByRef m As Message)
+                MyBase.WndProc(m)
+                If m.Msg = &HF AndAlso Backs.Count > 0 Then PaintBacks()
+            End Sub
+
+            Private Sub PaintBacks()
+                Dim strText As String = Text
+                Dim first As Integer = GetCharIndexFromPosition(System.Drawing.Point.Empty)
+                Dim last As Integer = GetCharIndexFromPosition(New System.Drawing.Point(ClientSize.Width, ClientSize.Height)) + 1
+                Dim selS As Integer = SelectionStart, selE As Integer = SelectionStart + SelectionLength
+                Using g As System.Drawing.Graphics = CreateGraphics(), sf As New System.Drawing.StringFormat(System.Drawing.StringFormat.GenericTypographic)
+                    sf.FormatFlags = sf.FormatFlags Or System.Drawing.StringFormatFlags.MeasureTrailingSpaces Or System.Drawing.StringFormatFlags.NoClip
+                    For Each b In Backs
+                        Using back As New System.Drawing.SolidBrush(b.Item3), fore As New System.Drawing.SolidBrush(b.Item4)
+                            For i As Integer = Math.Max(b.Item1, first) To Math.Min(b.Item1 + b.Item2, Math.Min(last, strText.Length)) - 1
+                                If (i >= selS AndAlso i < selE) OrElse strText(i) = ControlChars.Lf Then Continue For
+                                Dim p As System.Drawing.Point = GetPositionFromCharIndex(i)
+                                Dim p2 As System.Drawing.Point = GetPositionFromCharIndex(i + 1)
+                                Dim w As Single = If(p2.Y = p.Y AndAlso p2.X > p.X, p2.X - p.X, g.MeasureString(strText(i), Font, System.Drawing.PointF.Empty, sf).Width)
+                                g.FillRectangle(back, p.X, p.Y, w, Font.Height)
+                                g.DrawString(strText(i), Font, fore, p.X, p.Y, sf)
+                            Next
+                        End Using
+                    Next
+                End Using
+            End Sub
+        End Class
     End Class
 
 End Namespace
