@@ -154,7 +154,7 @@ Namespace Microsoft.Office.Interop.Word
             Return New Regex(pat, opt)
         End Function
 
-        ''' <summary>Literal text with Word's ^ codes (^p ^t ^l ^? ^# ^$ ^w ^^ ^nnn).</summary>
+        ''' <summary>Literal text with Word's ^ codes (^p ^t ^l ^? ^# ^$ ^w ^^ ^~ ^- ^s ^m ^n ^+ ^= ^nnn).</summary>
         Private Shared Function LiteralToRegex(str As String) As String
             Dim sb As New StringBuilder()
             Dim i As Integer = 0
@@ -172,6 +172,13 @@ Namespace Microsoft.Office.Interop.Word
                         Case "$"c : sb.Append("\p{L}")
                         Case "w"c : sb.Append("[ \t\u3000]+")
                         Case "^"c : sb.Append("\^")
+                        Case "~"c : sb.Append("\x1E")
+                        Case "-"c : sb.Append("\x1F")
+                        Case "s"c : sb.Append("\u00A0")
+                        Case "m"c : sb.Append("\f")
+                        Case "n"c : sb.Append("\x0E")
+                        Case "+"c : sb.Append("\u2014")
+                        Case "="c : sb.Append("\u2013")
                         Case Else
                             If Char.IsDigit(d) Then
                                 Dim j As Integer = i - 1

@@ -34,13 +34,14 @@ Namespace Microsoft.Office.Interop.Word
         Public ReadOnly Property Form As New Form()
         ''' <summary>Docked at the top of Form, for the ribbon.</summary>
         Public ReadOnly Property RibbonHost As New Panel()
-        ''' <summary>Docked at the right of Form, for the task panes.</summary>
+        ''' <summary>Docked at the right of Form, for the task panes (no width until some are put in).</summary>
         Public ReadOnly Property TaskPaneHost As New Panel()
         ''' <summary>Text now in the text box (Word's text with vbCr shown as vbLf).</summary>
         Private m_shown As String = ""
         Private m_busy As Boolean
         Private m_pending As Boolean
         Private m_closing As Boolean
+        Private m_inFormClosing As Boolean
         ''' <summary>The document changed since the text box was last filled.</summary>
         Private m_stale As Boolean = True
 
@@ -59,8 +60,7 @@ Namespace Microsoft.Office.Interop.Word
             RibbonHost.AutoSize = True
             RibbonHost.AutoSizeMode = AutoSizeMode.GrowAndShrink
             TaskPaneHost.Dock = DockStyle.Right
-            TaskPaneHost.AutoSize = True
-            TaskPaneHost.AutoSizeMode = AutoSizeMode.GrowAndShrink
+            TaskPaneHost.Width = 0
             Form.Controls.Add(m_rtb)
             Form.Controls.Add(TaskPaneHost)
             Form.Controls.Add(RibbonHost)
@@ -318,9 +318,15 @@ Namespace Microsoft.Office.Interop.Word
             End Try
         End Sub
 
+        ''' <summary>The person closes the window: the document closes (its Closing handlers may refuse).</summary>
         Private Sub OnFormClosing(sender As Object, e As FormClosingEventArgs)
             If m_closing Then Exit Sub
-            m_doc.Close()
+            m_inFormClosing = True
+            Try
+                m_doc.Close()
+            Finally
+                m_inFormClosing = False
+            End Try
             e.Cancel = Not m_closing
         End Sub
 
@@ -329,6 +335,7 @@ Namespace Microsoft.Office.Interop.Word
             m_closing = True
             RemoveHandler m_doc.Changed, AddressOf OnDocChanged
             m_app.OnWindowClosed(Me)
+            If m_inFormClosing Then Exit Sub
             Form.Close()
             Form.Dispose()
         End Sub
