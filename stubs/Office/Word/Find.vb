@@ -112,9 +112,16 @@ Namespace Microsoft.Office.Interop.Word
         End Function
 
         Private Function FirstHit(rx As Regex, strDoc As String, s As Integer, e As Integer) As Match
+            If Forward Then
+                Dim m As Match = rx.Match(strDoc, s, e - s)
+                While m.Success AndAlso m.Length = 0
+                    m = m.NextMatch()
+                End While
+                Return If(m.Success, m, Nothing)
+            End If
             Dim lst As List(Of Match) = Matches(rx, strDoc, s, e)
             If lst.Count = 0 Then Return Nothing
-            Return If(Forward, lst(0), lst(lst.Count - 1))
+            Return lst(lst.Count - 1)
         End Function
 
         Private Function ReplacementFor(m As Match) As String
