@@ -627,6 +627,27 @@ Partial Public Class clsPatStoryW_BL
 
         Private m_lstSsc As List(Of SuspendShowCommentsEtc)
 
+        Public Sub New()
+            m_lstSsc = New List(Of SuspendShowCommentsEtc)
+        End Sub
+
+        ' While a window has any registered target, its revisions and comments stay hidden. Every
+        ' entry of a window carries the setting from before the first one, so whichever entry goes
+        ' last puts it back.
+        Public Sub AddTargetContent(ByVal oWin As Word.Window, ByVal strName As String)
+            Dim sscFirst As SuspendShowCommentsEtc = m_lstSsc.Find(Function(x) x.Window.Equals(oWin))
+            Dim ssc As New SuspendShowCommentsEtc(oWin, strName)
+            If sscFirst IsNot Nothing Then ssc.ShowRevisionsAndComments = sscFirst.ShowRevisionsAndComments
+            m_lstSsc.Add(ssc)
+        End Sub
+
+        Public Sub RemoveTargetContent(ByVal oWin As Word.Window, ByVal strName As String)
+            Dim ssc As SuspendShowCommentsEtc = m_lstSsc.Find(Function(x) x.Window.Equals(oWin) AndAlso x.Name = strName)
+            If ssc Is Nothing Then Return
+            m_lstSsc.Remove(ssc)
+            If Not m_lstSsc.Exists(Function(x) x.Window.Equals(oWin)) Then ssc.Resume()
+        End Sub
+
     End Class
 
 End Class
