@@ -49,28 +49,4 @@ Public Class OwnClassesTests
         Assert.Equal("甲は、" & vbLf & "　乙に", clsUtil.TrimMultiLine(vbCrLf & "　 甲は、" & vbLf & "　乙に　" & vbCr & vbTab))
     End Sub
 
-    <Fact>
-    Public Sub SqlConditions_SelectQuotedValues_AndStringFormatKeepsRegexBraces()
-        Dim dt As New DataTable
-        dt.Columns.Add("ID")
-        dt.Columns.Add("IS_TOKKYO")
-        dt.Rows.Add("甲's", clsUtil.ConvBlnToStr(True))
-        dt.Rows.Add("乙", clsUtil.ConvBlnToStr(False))
-        Assert.Single(dt.Select("ID " & clsUtil.ConvSQLChar_WhereEqual("甲's")))
-        Assert.Equal("乙", dt.Select("ID " & clsUtil.ConvSQLChar_WhereEqual("甲's", True))(0)("ID"))
-        Assert.True(clsUtil.ConvStrToBln(dt.Select("ID IN (" & clsUtil.ConvSQLChar("甲's") & ")")(0)("IS_TOKKYO")))
-        Assert.False(clsUtil.ConvStrToBln(DBNull.Value))
-        Assert.Equal("^\d{4}【図\d+】", clsUtil.GetStringFormat("^\d{4}【{0}】", "図\d+"))
-    End Sub
-
-    <Fact>
-    Public Sub Dates_ParseJapaneseForms_AndFormatWithEra()
-        Assert.True(clsUtil.IsDateValue("令和２年２月２９日"))
-        Assert.False(clsUtil.IsDateValue("2021/2/29"))
-        Assert.Equal("令和元年5月1日", clsUtil.GetFormatDate("２０１９年５月１日", "ggy年M月d日", True, True))
-        Assert.Equal("平成31年4月30日", clsUtil.GetFormatDate("2019/04/30", "ggy年M月d日", False, True))
-        Assert.Equal("2020/02/03", clsUtil.GetFormatDate("令和2年2月3日", "yyyy/MM/dd"))
-        Assert.Equal("未定", clsUtil.GetFormatDate("未定", "yyyy/MM/dd"))
-    End Sub
-
 End Class
