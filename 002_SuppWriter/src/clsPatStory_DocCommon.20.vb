@@ -641,6 +641,13 @@ Cl_02:
                 Me.m_strExplanation = value
             End Set
         End Property
+
+        ''' <summary>True for a usable sign; an entry with Err holds a message in Sign.</summary>
+        Public ReadOnly Property Enabled As Boolean
+            Get
+                Return Not Me.m_blnErr
+            End Get
+        End Property
     End Class
 
     Partial Public Class ListSignData
