@@ -8,7 +8,130 @@ Partial Public Class clsDocText
     Inherits Form
 
 #Region " Enum [PSDocImage][PSDocImageList]"
+    ''' <summary>
+    ''' An image of the read document: its kind and number, and a PNG copy (TempFile) that the
+    ''' converted text names LocalFileName. An image over 2677×4015 pixels (4015×2677 when wider
+    ''' than high) is shrunk to fit; IsShrunkImage and OriginalImageSize tell so. An image that
+    ''' cannot be read has no TempFile.
+    ''' </summary>
+    Public Class PSDocImage
+        Public Enum IMAGE_TYPE
+            Figure = clsPatStory_Common_BL.IMAGE_TYPE.Figure
+            Table = clsPatStory_Common_BL.IMAGE_TYPE.Table
+            Chem = clsPatStory_Common_BL.IMAGE_TYPE.Chem
+            Math = clsPatStory_Common_BL.IMAGE_TYPE.Math
+            Unknown = clsPatStory_Common_BL.IMAGE_TYPE.Unknown
+        End Enum
 
+        Private m_imgType As IMAGE_TYPE
+        Private m_strLocalFileName As String
+        Private m_strImageNo As String
+        Private m_tmpFile As clsUtil.TempFile = Nothing
+        Private m_sizOriginal As Size = Size.Empty
+        Private m_blnShrunk As Boolean = False
+
+        ''' <summary>The copy of strFile is named strFilePref plus ".png".</summary>
+        Public Sub New(ByVal imgType As IMAGE_TYPE, ByVal strFilePref As String, ByVal strFile As String, ByVal strImageNo As String)
+            SetInit(imgType, strFilePref & ".png", strFile, strImageNo)
+        End Sub
+
+        Public Sub New(ByVal imgType As IMAGE_TYPE, ByVal strLocalFileName As String, ByVal tf As clsUtil.TempFile, ByVal strImageNo As String)
+            SetInit(imgType, strLocalFileName, tf.FileName, strImageNo)
+        End Sub
+
+        Public ReadOnly Property ImageType As IMAGE_TYPE
+            Get
+                Return m_imgType
+            End Get
+        End Property
+
+        Public ReadOnly Property ImageNo As String
+            Get
+                Return m_strImageNo
+            End Get
+        End Property
+
+        Public ReadOnly Property LocalFileName As String
+            Get
+                Return m_strLocalFileName
+            End Get
+        End Property
+
+        Public ReadOnly Property TempFile As clsUtil.TempFile
+            Get
+                Return m_tmpFile
+            End Get
+        End Property
+
+        Public ReadOnly Property IsShrunkImage As Boolean
+            Get
+                Return m_blnShrunk
+            End Get
+        End Property
+
+        Public ReadOnly Property OriginalImageSize As Size
+            Get
+                Return m_sizOriginal
+            End Get
+        End Property
+
+        ''' <summary>Figures are kept with the specification; other images by where they stand.</summary>
+        Public ReadOnly Property DocID As String
+            Get
+                If m_imgType = IMAGE_TYPE.Figure Then Return "SPECIFICATION"
+                Return ""
+            End Get
+        End Property
+
+        Private Sub SetInit(ByVal imgType As IMAGE_TYPE, ByVal strLocalFileName As String, ByVal strFile As String, ByVal strImageNo As String)
+            m_imgType = imgType
+            m_strLocalFileName = strLocalFileName
+            m_strImageNo = strImageNo
+
+            Dim bmp As Bitmap
+            Try
+                bmp = New Bitmap(strFile)
+            Catch ex As Exception
+                Exit Sub
+            End Try
+            Using bmp
+                m_sizOriginal = bmp.Size
+                m_blnShrunk = clsPatStory_Common_BL.GetShrinkSize(bmp.Size) <> bmp.Size
+                m_tmpFile = New clsUtil.TempFile("", False)
+                If m_blnShrunk Then
+                    Using bmpNew As Bitmap = clsPatStory_Common_BL.ShrinkImage(bmp)
+                        bmpNew.Save(m_tmpFile.FileName, Imaging.ImageFormat.Png)
+                    End Using
+                Else
+                    bmp.Save(m_tmpFile.FileName, Imaging.ImageFormat.Png)
+                End If
+            End Using
+        End Sub
+    End Class
+
+    ''' <summary>An image found after a heading: its kind, number and file.</summary>
+    Private Structure IMAGE_INFO
+        Public ImageType As PSDocImage.IMAGE_TYPE
+        Public ImageNo As String
+        Public File As String
+
+        Public Sub New(ByVal imgType As PSDocImage.IMAGE_TYPE, ByVal strImageNo As String, ByVal strFile As String)
+            ImageType = imgType
+            ImageNo = strImageNo
+            File = strFile
+        End Sub
+    End Structure
+
+    ''' <summary>An img tag of PDF-made HTML and the area it covers on its page.</summary>
+    Private Structure PDF_IMAGE_INFO
+        Public ImgTag As String
+        Public Area As RectangleF
+
+        Public Sub New(ByVal strImgTag As String, ByVal rec As RectangleF)
+            ImgTag = strImgTag
+            Area = rec
+        End Sub
+    End Structure
 
 #End Region
 

@@ -349,6 +349,60 @@ Partial Public Class clsDocText
     End Sub
 
     ''' <summary>
+    ''' Turns the PDF m_strDocFile into text with Ghostscript (txtwrite, one file per page) and, in
+    ''' m_strHtmlFile, HTML of that text in which a page ending with a figure or table heading
+    ''' (such as 【図１】) is followed by the page rendered as an image. Failures are stored in
+    ''' m_exConvert, as for ConvDocToHTML.
+    ''' </summary>
+    Private Sub ConvPdfToHTML()
+        Try
+            If m_strGSExePath = "" Then
+                Throw New clsPatStory_Exception.FileNotAvailableException("PDFファイルの読込にはGhostscriptが必要です。")
+            End If
+
+            Dim strWorkPath As String = Path.GetDirectoryName(m_strHtmlFile)
+            RunGhostscript("-dSAFER -dBATCH -dNOPAUSE -sDEVICE=txtwrite -sOutputFile=""" & Path.Combine(strWorkPath, "page%d.txt") & """ """ & m_strDocFile & """")
+
+            Dim sbText As New System.Text.StringBuilder
+            Dim sbHtml As New System.Text.StringBuilder("<html><head><meta http-equiv=""Content-Type"" content=""text/html; charset=UTF-8""></head><body>")
+            Dim intPage As Integer = 1
+            Do While File.Exists(Path.Combine(strWorkPath, "page" & intPage & ".txt"))
+                Dim strPage As String = File.ReadAllText(Path.Combine(strWorkPath, "page" & intPage & ".txt"), System.Text.Encoding.UTF8)
+                sbText.Append(strPage).Append(vbLf)
+                sbHtml.Append(Replace(System.Web.HttpUtility.HtmlEncode(strPage), vbLf, "<br>"))
+                If m_blnReqImages AndAlso Regex.IsMatch(strPage, "【[図表化数][^】]+】\s*$") Then
+                    Dim strPng As String = Path.Combine(strWorkPath, "page" & intPage & ".png")
+                    RunGhostscript(String.Format(GS_ARGUMENT, m_strDocFile, strPng, intPage))
+                    sbHtml.Append("<img src=""" & New Uri(strPng).AbsoluteUri & """>")
+                End If
+                sbHtml.Append("<br>")
+                intPage += 1
+            Loop
+            sbHtml.Append("</body></html>")
+
+            m_strText = sbText.ToString
+            File.WriteAllText(m_strHtmlFile, sbHtml.ToString, System.Text.Encoding.UTF8)
+
+        Catch ex As Exception
+            clsLog.WriteLog("clsDocText.ConvPdfToHTML", clsLog.ERR_LEVEL.ERR, ex.ToString)
+            m_exConvert = ex
+        End Try
+    End Sub
+
+    ''' <summary>Runs the Ghostscript console program with the arguments and waits for it.</summary>
+    Private Sub RunGhostscript(ByVal strArguments As String)
+        Dim psi As New ProcessStartInfo(m_strGSExePath, strArguments)
+        psi.UseShellExecute = False
+        psi.CreateNoWindow = True
+        Using prc As Process = Process.Start(psi)
+            prc.WaitForExit()
+            If prc.ExitCode <> 0 Then
+                Throw New clsPatStory_Exception.FileNotAvailableException(clsUtil.GetStringFormat("PDFファイルを変換できません。" & vbCrLf & "（{0}）", m_strDocFile))
+            End If
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Renders a metafile onto a white 24-bit bitmap of the given size and saves it as
     ''' ole&lt;id&gt;.png. A zero width or height makes the Bitmap constructor throw.
     ''' </summary>

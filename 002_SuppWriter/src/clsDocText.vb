@@ -25,6 +25,9 @@ Partial Public Class clsDocText
 
     ' Word文書内イメージの開始マーク
     ' Word文書内イメージの終了マーク
+    ' テキスト化の間、残すタグの < と > の代わりに置く文字列
+    Const DUMMY_HTML_OPEN_TAG As String = "＠＃＄DUMMYHTMLOPEN＄＃＠"
+    Const DUMMY_HTML_CLOSE_TAG As String = "＠＃＄DUMMYHTMLCLOSE＄＃＠"
     ' ダミー項目名
     Const DUMMY_APP_ITEM As String = "【ＤＵＭＭＹ】"
     ' 明細書キー
