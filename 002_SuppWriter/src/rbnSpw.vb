@@ -523,8 +523,13 @@ Public Class rbnSpw
 
     Private Sub cmdShowManual_Click(sender As Object, e As RibbonControlEventArgs) Handles cmdShowManual.Click
         ' Process.Start passes the address to the shell, so it opens in the user's default
-        ' handler.
-        System.Diagnostics.Process.Start("https://www.vendor.example/manual/typeZ.pdf")
+        ' handler. Mono's shell can't open an address, so there it goes to the desktop's opener.
+        Dim url As String = "https://www.vendor.example/manual/typeZ.pdf"
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", url)
+        Else
+            System.Diagnostics.Process.Start(url)
+        End If
 
     End Sub
 End Class

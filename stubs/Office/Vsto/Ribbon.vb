@@ -169,7 +169,7 @@ Namespace Microsoft.Office.Tools.Ribbon
             If inMenu Then
                 item = New ToolStripMenuItem()
             Else
-                item = New ToolStripButton() With {.TextImageRelation = TextImageRelation.ImageAboveText}
+                item = New ToolStripButton()
             End If
             item.Text = Label
             If ShowImage Then item.Image = Image
@@ -236,13 +236,12 @@ Namespace Microsoft.Office.Tools.Ribbon
         End Sub
 
         Friend Function CreateBox() As GroupBox
-            Dim strip As New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .CanOverflow = False, .Dock = DockStyle.Fill}
+            Dim strip As New ToolStrip With {.GripStyle = ToolStripGripStyle.Hidden, .CanOverflow = False, .Dock = DockStyle.None, .Location = New Point(3, 16)}
             For Each ctl In Items
                 strip.Items.Add(ctl.CreateItem(False))
             Next
-            Dim box As New GroupBox With {.Text = Label, .Name = Name, .Tag = Me}
-            Dim size As Size = strip.PreferredSize
-            box.Size = New Size(Math.Max(size.Width, TextRenderer.MeasureText(Label, box.Font).Width) + 16, size.Height + 24)
+            Dim box As New GroupBox With {.Text = Label, .Name = Name, .Tag = Me, .AutoSize = True, .AutoSizeMode = AutoSizeMode.GrowAndShrink}
+            box.MinimumSize = New Size(TextRenderer.MeasureText(Label, box.Font).Width + 16, 0)
             box.Controls.Add(strip)
             Return box
         End Function
