@@ -309,17 +309,17 @@ Namespace Microsoft.Office.Tools.Ribbon
         Private Sub HostShowIn(area As Control) Implements IHostedRibbon.ShowIn
             Dim pages As TabControl = area.Controls.OfType(Of TabControl)().FirstOrDefault()
             If pages Is Nothing Then
-                pages = New TabControl With {.Dock = DockStyle.Fill}
+                pages = New TabControl With {.Dock = DockStyle.Top, .Height = 0}
                 area.Controls.Add(pages)
             End If
-            Dim height As Integer = 0
             For Each ribbonTab In Tabs
                 If ribbonTab.Groups.Count = 0 Then Continue For
                 Dim page As TabPage = ribbonTab.CreatePage()
                 pages.TabPages.Add(page)
-                height = Math.Max(height, page.Controls(0).Controls.Cast(Of Control)().Max(Function(box) box.Height))
+                Dim height As Integer = page.Controls(0).Controls.Cast(Of Control)().Max(Function(box) box.PreferredSize.Height)
+                pages.Height = Math.Max(pages.Height, height + pages.ItemSize.Height + 16)
             Next
-            area.Height = Math.Max(area.Height, height + pages.ItemSize.Height + 16)
+            area.Height = pages.Height
         End Sub
     End Class
 
