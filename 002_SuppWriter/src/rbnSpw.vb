@@ -304,7 +304,7 @@ Public Class rbnSpw
 
                 ' The words of one group are joined, e.g. {"A","B","C"} gives key "A" & vbLf & "B"
                 ' & vbLf & "C" and orgWord "A，B，C". An empty group gives "" for both.
-                For Each word In lst
+                For Each word As String In lst
                     If (key <> "") Then
                         key &= vbLf
                         orgWord &= "，"
@@ -377,7 +377,7 @@ Public Class rbnSpw
                 Dim orgWord As String = ""
 
                 ' Same join as in CheckSynonym: line feeds for key, full-width commas for orgWord.
-                For Each word In lst
+                For Each word As String In lst
                     If (key <> "") Then
                         key &= vbLf
                         orgWord &= "，"
@@ -523,8 +523,13 @@ Public Class rbnSpw
 
     Private Sub cmdShowManual_Click(sender As Object, e As RibbonControlEventArgs) Handles cmdShowManual.Click
         ' Process.Start passes the address to the shell, so it opens in the user's default
-        ' handler.
-        System.Diagnostics.Process.Start("https://www.vendor.example/manual/typeZ.pdf")
+        ' handler. Mono's shell can't open an address, so there it goes to the desktop's opener.
+        Dim url As String = "https://www.vendor.example/manual/typeZ.pdf"
+        If Environment.OSVersion.Platform = PlatformID.Unix Then
+            System.Diagnostics.Process.Start("xdg-open", url)
+        Else
+            System.Diagnostics.Process.Start(url)
+        End If
 
     End Sub
 End Class
