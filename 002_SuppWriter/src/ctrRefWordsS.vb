@@ -199,7 +199,7 @@ Public Class ctrRefWordsS
 
             '文書中の名称
             Dim lstName As New List(Of String)
-            Dim ttls As TextWordList = GetTextWordList(strRngText, True, True, lstAcceptWord)
+            Dim ttls As TextWordList = clsPatStory_DocCommon.GetTextWordList(strRngText, True, True, lstAcceptWord)
 
             Dim strOrBuf As String = ""
             ' The words are ordered longest first so that, in the alternation, a longer word wins
@@ -860,7 +860,7 @@ Public Class ctrRefWordsS
             ' either side of it are taken separately.
             strSentence = Regex.Replace(String.Concat("", strSentence), "(および|及び|または|又は|もしくは|若しくは|あるいは|或いは|或は)", vbLf)
             Dim lstWord As New List(Of String)
-            Dim lstWordBuf As TextWordList = GetTextWordList(strSentence, True, True, Nothing)
+            Dim lstWordBuf As TextWordList = clsPatStory_DocCommon.GetTextWordList(strSentence, True, True, Nothing)
             lstWord.AddRange(lstWordBuf.WordList)
             ' Names sampled last time that no longer appear in the sentence are reported as
             ' deleted. On the first call m_lstName is empty, so nothing is deleted.
@@ -1721,7 +1721,7 @@ Public Class ctrRefWordsS
                 Exit Sub
             End If
 
-            If e.Button = Windows.Forms.MouseButtons.Right Then
+            If e.Button = System.Windows.Forms.MouseButtons.Right Then
                 dgvWord.Focus()
 
                 Dim cel As DataGridViewCell = dgvWord(e.ColumnIndex, e.RowIndex)

@@ -792,7 +792,7 @@ Public Class dlgBatchCheckResultW
             Throw New clsPatStory_Exception.FileUsingOtherProcessException(ex.Message)
         End Try
 
-        clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.SUC, "完了", "{0}を出力しました。", "警告メッセージ一覧")
+        clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.INF, "完了", "{0}を出力しました。", "警告メッセージ一覧")
     End Sub
 
     Private Function GetOutputGridRowMsg(ByVal intRow As Integer) As String

@@ -166,18 +166,18 @@ Partial Public Class dlgCheckDocWordsS
         Dim rslt As clsPatStory_DocCommon.TextWordList = clsPatStory_DocCommon.GetTextWordList(strAllText, True, True, Nothing)
         ' Words are listed by count, most frequent first; counts of 7, 2 and 5 are shown as 7, 5,
         ' 2.
-        m_lstWordData.AddRange((From C As clsPatStory_Common_BL.WordCountInfo In rslt.WordCountList Order By C.CNT Descending Select New WordGridData(C.STR, C.CNT)).ToList)
+        m_lstWordData.AddRange((From C As clsPatStory_Common_BL.WordCountInfo In rslt.WordCountList Order By C.Count Descending Select New WordGridData(C.Word, C.Count)).ToList)
 
-        ' Only words longer than one character and without a BaseWord are searched for repeats and
-        ' variants.
-        lstWF = m_lstWordData.FindAll(Function(x) x.strWord.Length > 1 AndAlso x.BaseWord Is Nothing)
+        ' Only words longer than one character and without an ordinal prefix (第1の…) are searched
+        ' for repeats and variants.
+        lstWF = m_lstWordData.FindAll(Function(x) x.Word.Length > 1 AndAlso x.WordWithoutOrdinal = x.Word)
 
         'repeat
         SetRepeatList(lstWF, strAllText)
 
         'Fluctuation
         lstFluct = (From W As WordGridData In lstWF Where W.Fluctuation > 1 Order By W.Fluctuation).ToList
-        ' Only words with more than one variant are kept, ordered by variant count ascending.
+        ' Only words of the checked length are kept, shortest first.
         SetFluctuationList(lstFluct)
 
         'Unit
@@ -232,7 +232,7 @@ Partial Public Class dlgCheckDocWordsS
             Using dlg As New dlgSearchWordsInfoS(strAllText)
                 ' The lists are rebuilt only when the settings dialog returns OK; Cancel keeps the
                 ' current lists.
-                If dlg.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
+                If dlg.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
                     SetForm()
                 End If
             End Using
@@ -289,7 +289,7 @@ Partial Public Class dlgCheckDocWordsS
             ' Header clicks have a RowIndex of -1 and are ignored.
             If e.RowIndex < 0 Then Return
 
-            If e.Button = Windows.Forms.MouseButtons.Right Then
+            If e.Button = System.Windows.Forms.MouseButtons.Right Then
                 ' A right click selects only the first cell of the clicked row, so the context
                 ' menu acts on that row.
                 dgv.ClearSelection()

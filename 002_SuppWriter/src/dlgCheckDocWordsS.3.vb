@@ -518,8 +518,8 @@ Partial Public Class dlgCheckDocWordsS
         ' Shutdown event.
         Me.m_doc = Globals.Factory.GetVstoObject(DirectCast(w_doc, Word._Document))
 
-        ' Subscribes FormRegionShutdown to the document's Shutdown event.
-        AddHandler Me.m_doc.Shutdown, AddressOf Me.FormRegionShutdown
+        ' Subscribes doc_Shutdown to the document's Shutdown event.
+        AddHandler Me.m_doc.Shutdown, AddressOf Me.doc_Shutdown
     End Sub
 
     Private Sub RefreshForm()

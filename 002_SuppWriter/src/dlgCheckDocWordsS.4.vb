@@ -3,9 +3,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class dlgCheckDocWordsS
     Inherits System.Windows.Forms.Form
 
-    ''' <summary> データが存在しない時に表示するメッセージ欄テキスト </summary>
-    Const TEXT_LABEL_MSG_NO_REG_DATA As String = "抽出対象の{0}が登録されていません。" & vbCrLf &
-                                                 "左下の「{1}」ボタンより、{0}を登録してください。"
 
 
     ''' <summary>========================================================================
@@ -42,7 +39,7 @@ Partial Public Class dlgCheckDocWordsS
             Case KEY_COND_E_WORD
                 ' With no registered reference terms the grid stays empty and only the message is
                 ' shown.
-                If objClaimWI.IsExist(True) = False Then
+                If objClaimWI.dtAccept(False).Rows.Count = 0 Then
                     ' 英字用語登録データが存在しない場合は、エラーとする
                     strMsg = clsUtil.GetStringFormat(TEXT_LABEL_MSG_NO_REG_DATA, DISP_COND_E_WORD, cmdSetUp.Text)
                 Else
@@ -97,8 +94,8 @@ Partial Public Class dlgCheckDocWordsS
         'オプション条件を満たす類似リスト一覧を抽出し、LinqのOrderBy()を使用してソートする
         Dim lstSW As List(Of SimilarWordInfo) = (From sw As SimilarWordInfo In m_lstSimilarWord
                                                  Where Regex.IsMatch(sw.Word, strLength) AndAlso
-                                                      sw.Length >= intMinForCheckFluctuation
-                                                 Order By New FluctuationWordSortKey(sw.Length, sw.WordCount, sw.Word)
+                                                      sw.Word.Length >= intMinForCheckFluctuation
+                                                 Order By New FluctuationWordSortKey(sw.Word, cboSort_Fluctuation.SelectedValue)
                                                  ).ToList
 
         For i As Integer = 0 To lstSW.Count - 1
@@ -109,7 +106,7 @@ Partial Public Class dlgCheckDocWordsS
                                                               Where SameWithoutSymbol(smw) AndAlso
                                                                     Not (IsSymbol(smw.RefWord.Substring(0, 1))) AndAlso
                                                                     Not (IsSymbol(smw.RefWord.Substring(smw.RefWord.Length - 1, 1)))
-                                                              Order By smw.Length
+                                                              Order By smw.ToString.Length
                                                               , smw.RefWord
                                                               ).ToList
 
@@ -395,7 +392,7 @@ Partial Public Class dlgCheckDocWordsS
             m_lstRepeat.AddRange(
                 From wgTmp As WordGridData In lstWgd
                 Where wgTmp.StartChangeChr AndAlso wgTmp.EndChangeChr
-                Select wgTmp.DispWord)
+                Select wgTmp.Word)
         End If
 
         '原稿の繰り返しを取得する
@@ -433,7 +430,7 @@ Partial Public Class dlgCheckDocWordsS
 
         ' 文書内の単位一覧を設定
         ' とりあえず単位の文字昇順、単位の小数の昇順でソート
-        m_lstUnitValue = clsPatStory_Common_BL.GetUnitInDoc(strText).OrderBy(Function(ut) ut.Unit).ThenBy(Function(ut) ut.Decimal).ToList
+        m_lstUnitValue = clsPatStory_Common_BL.GetUnitInDoc(strText).OrderBy(Function(ut) ut.Unit).ThenBy(Function(ut) ut.GetNumericValue()).ToList
 
     End Sub
 
@@ -502,7 +499,7 @@ Partial Public Class dlgCheckDocWordsS
         Next
 
         '最長一致部分列を探す
-        Dim lstMatchPoint = GetNearestMatrix(lstLCSMatrix, 0, New LCSPos(Nothing))
+        Dim lstMatchPoint = GetNearestMatrix(lstLCSMatrix, 0, New LCSPos())
         lstLCSPos = (From p In lstMatchPoint Where p IsNot Nothing).ToList
 
         For Each nstLCSPos As LCSPos In lstLCSPos
@@ -623,8 +620,8 @@ Partial Public Class dlgCheckDocWordsS
         ' 候補を取得する
         lstNearestLCSMatrix = (From lcsMtx As LCSMatrix
                                In lstMtx
-                               Where lcsMtx.X >= pParent.Pos.X AndAlso
-                                     lcsMtx.Y >= pParent.Pos.Y AndAlso
+                               Where lcsMtx.Pos.X >= pParent.Pos.X AndAlso
+                                     lcsMtx.Pos.Y >= pParent.Pos.Y AndAlso
                                      lcsMtx.Value > intCurVal
                                Order By lcsMtx.Value
                                 ).ToList

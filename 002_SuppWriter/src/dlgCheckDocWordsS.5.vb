@@ -218,7 +218,7 @@ Partial Public Class dlgCheckDocWordsS
             ' is then skipped.
             Throw New clsPatStory_Exception.FileUsingOtherProcessException(ex.Message)
         End Try
-        clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.Info, "完了", "{0}を出力しました。", strFileName2)
+        clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.INF, "完了", "{0}を出力しました。", strFileName2)
     End Sub
 
     ''' <summary>

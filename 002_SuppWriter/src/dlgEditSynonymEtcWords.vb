@@ -130,7 +130,7 @@ Public Class dlgEditSynonymEtcWords
         ' below. For example, "a  b" with a line break and "c" becomes three entries.
         Dim astrWords = Split(strWords, vbLf)
         If astrWords.Length < 2 Then
-            clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.Ok, "確認", "少なくとも2つ以上の{0}キーワードを入力してください。", m_strTypeName)
+            clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.WAR, "確認", "少なくとも2つ以上の{0}キーワードを入力してください。", m_strTypeName)
             Return (False)
         End If
         ' Words is set only here, so it stays Nothing unless the user confirmed a list of at least

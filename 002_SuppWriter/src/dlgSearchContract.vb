@@ -343,7 +343,7 @@ Public Class dlgSearchContract
             '文字列を検索
             Dim doc_texts As List(Of ContractDocTemp.TempDocText) = Me.m_tmp.SearchDocText(astrWords)
             If doc_texts.Count = 0 Then
-                clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.INFO, "検出データなし", "{0}が見つかりませんでした。", "対象の文書")
+                clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.INF, "検出データなし", "{0}が見つかりませんでした。", "対象の文書")
                 Exit Sub
             End If
 

@@ -233,13 +233,13 @@ Public Class dlgSearchWordsInfoS
             objRow = dgvExcept.Rows(intI)
             objRow.Cells(COL_WORD_EXCEPT.Index).Value = Trim("" & objRow.Cells(COL_WORD_EXCEPT.Index).Value)
             If "" & objRow.Cells(COL_WORD_EXCEPT.Index).Value = "" Then
-                ShowMsg(Me, MSG_TYPE.CheckNGInputCheck, "入力エラー", "「{0}」を入力してください。", COL_WORD_EXCEPT.HeaderText)
+                ShowMsg(Me, MSG_TYPE.WAR, "入力エラー", "「{0}」を入力してください。", COL_WORD_EXCEPT.HeaderText)
                 objRow.Cells(COL_WORD_EXCEPT.Index).Selected = True
                 Return False
             End If
             ' The blank list item maps to no type, so it is rejected here just like an empty cell.
             If clsPatStory_Common_BL.ClaimWordsInfo.GetExceptTypeByName("" & objRow.Cells(COL_EXCEPT_TYPE.Index).Value) = "" Then
-                ShowMsg(Me, MSG_TYPE.CheckNGInputCheck, "入力エラー", "「{0}」を選択してください。", COL_EXCEPT_TYPE.HeaderText)
+                ShowMsg(Me, MSG_TYPE.WAR, "入力エラー", "「{0}」を選択してください。", COL_EXCEPT_TYPE.HeaderText)
                 objRow.Cells(COL_EXCEPT_TYPE.Index).Selected = True
                 Return False
             End If
@@ -251,7 +251,7 @@ Public Class dlgSearchWordsInfoS
             objRow = dgvAccept.Rows(intI)
             objRow.Cells(COL_WORD_ACCEPT.Index).Value = Trim("" & objRow.Cells(COL_WORD_ACCEPT.Index).Value)
             If "" & objRow.Cells(COL_WORD_ACCEPT.Index).Value = "" Then
-                ShowMsg(Me, MSG_TYPE.CheckNGInputCheck, "入力エラー", "「{0}」を入力してください。", COL_WORD_ACCEPT.HeaderText)
+                ShowMsg(Me, MSG_TYPE.WAR, "入力エラー", "「{0}」を入力してください。", COL_WORD_ACCEPT.HeaderText)
                 objRow.Cells(COL_WORD_ACCEPT.Index).Selected = True
                 Return False
             End If

@@ -274,7 +274,7 @@ Public Class dlgSelectE_WordsW
 
         '一件もデータ無しの場合、
         If Me.dgvWords.Rows.Count = 0 Then
-            ShowMsg(Me, MSG_TYPE.Information, "確認", _
+            ShowMsg(Me, MSG_TYPE.INF, "確認", _
                     "{0}を抽出できませんでした。", "英字略語")
             ' This runs inside the constructor, before the dialog is shown. The caller reads
             ' NoData to decide whether to show the dialog at all.
@@ -323,7 +323,7 @@ Public Class dlgSelectE_WordsW
 
         '追加対象が一件もない場合、
         If blnResult = False Then
-            ShowMsg(Me, MSG_TYPE.Information, "入力エラー", "「{0}」を選択してください。", Me.COL_ADD.HeaderText)
+            ShowMsg(Me, MSG_TYPE.INF, "入力エラー", "「{0}」を選択してください。", Me.COL_ADD.HeaderText)
         End If
 
         Return blnResult

@@ -158,7 +158,7 @@ Public Class dlgSelectUnitsW
         ' This runs inside the constructor, so the message appears before the dialog is shown.
         ' NoData reports this case.
         If dgvUnits.Rows.Count = 0 Then                 ' データなしの場合
-            Call clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.Info, _
+            Call clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.INF, _
                                          "確認", _
                                          "{0}を抽出できませんでした。", _
                                          "数量単位")
@@ -199,7 +199,7 @@ Public Class dlgSelectUnitsW
         Next
         ' Nothing ticked keeps the dialog open with no DialogResult set.
         If Not blnHaveData Then
-            Call clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.Info, _
+            Call clsPatStory_Msg.ShowMsg(Me, clsPatStory_Msg.MSG_TYPE.INF, _
                                          "入力エラー", _
                                          "「{0}」を選択してください。", _
                                          COL_ADD.HeaderText)

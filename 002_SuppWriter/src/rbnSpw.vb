@@ -304,7 +304,7 @@ Public Class rbnSpw
 
                 ' The words of one group are joined, e.g. {"A","B","C"} gives key "A" & vbLf & "B"
                 ' & vbLf & "C" and orgWord "A，B，C". An empty group gives "" for both.
-                For Each word In lst
+                For Each word As String In lst
                     If (key <> "") Then
                         key &= vbLf
                         orgWord &= "，"
@@ -377,7 +377,7 @@ Public Class rbnSpw
                 Dim orgWord As String = ""
 
                 ' Same join as in CheckSynonym: line feeds for key, full-width commas for orgWord.
-                For Each word In lst
+                For Each word As String In lst
                     If (key <> "") Then
                         key &= vbLf
                         orgWord &= "，"
