@@ -134,10 +134,10 @@ Public Class dlgSearchWordsInfoS
         ' The blank item lets rows with no condition, such as newly added ones, be shown before
         ' the user picks a condition.
         COL_EXCEPT_TYPE.Items.Add("")
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Sentence))
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Word))
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Phase))
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Other))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Equal))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Start))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Finish))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Include))
 
         For intI = 0 To clm.dtExcept.Rows.Count - 1
             row = clm.dtExcept.Rows(intI)
@@ -146,7 +146,7 @@ Public Class dlgSearchWordsInfoS
             dgvExcept.Rows.Add(clsUtil.ConvStrToBln(CStr(row("USE"))), "" & row("WORD"), clm.GetExceptTypeName("" & row("EXCEPT_TYPE")))
         Next
         ' 受理グリッド設定
-        dt = clm(False)
+        dt = clm.dtAccept(False)
         For intI = 0 To dt.Rows.Count - 1
             row = dt.Rows(intI)
             dgvAccept.Rows.Add("" & row("WORD"))

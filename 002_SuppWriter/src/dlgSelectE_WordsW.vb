@@ -211,7 +211,7 @@ Public Class dlgSelectE_WordsW
             ' already known.
             liAnother = New List(Of String)
             '保持ワーズマスタから取得
-            dt = c.Item(False)
+            dt = c.dtAccept(False)
             For r As Integer = 0 To dt.Rows.Count - 1
                 liAnother.Add(CType(dt.Rows(r)!WORD, String))
             Next r
