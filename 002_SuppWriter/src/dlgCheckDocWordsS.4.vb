@@ -100,10 +100,15 @@ Partial Public Class dlgCheckDocWordsS
 
         For i As Integer = 0 To lstSW.Count - 1
             Dim sw As SimilarWordInfo = lstSW.Item(i)
-            ' Kept entries differ only by symbols, and their reference word neither begins nor
-            ' ends with one.
+            ' Kept entries pass the option filters of the dialog (symbol-only differences, length
+            ' difference, unmatched count and part), and their reference word neither begins nor
+            ' ends with a symbol.
             Dim lstSimilarWordList As List(Of SimilarWord) = (From smw As SimilarWord In sw.SimilarWordList
-                                                              Where SameWithoutSymbol(smw) AndAlso
+                                                              Where Not (chkIgnoreUnmatchSymbol.Checked AndAlso SameWithoutSymbol(smw)) AndAlso
+                                                                    (Not chkShowWordLengthDiff.Checked OrElse smw.WordLengthDiff <= numFilterLengthDiff.Value) AndAlso
+                                                                    smw.UnMatchCount() <= numFilterMaxUnmatch.Value AndAlso
+                                                                    (Not chkUnmatchPart.Checked OrElse (rdoUnmatchFirst.Checked AndAlso smw.UnmatchFirst) OrElse
+                                                                     (rdoUnmatchMiddle.Checked AndAlso smw.UnmatchMiddle) OrElse (rdoUnmatchLast.Checked AndAlso smw.UnmatchLast)) AndAlso
                                                                     Not (IsSymbol(smw.RefWord.Substring(0, 1))) AndAlso
                                                                     Not (IsSymbol(smw.RefWord.Substring(smw.RefWord.Length - 1, 1)))
                                                               Order By smw.ToString.Length
@@ -145,6 +150,8 @@ Partial Public Class dlgCheckDocWordsS
 
         '今回分のグリッドをクリアする
         dgvFluctuation.Rows.Clear()
+        ' The marked cells belonged to the cleared rows.
+        m_lstSelectedCell.Clear()
 
         For i As Integer = 0 To lstFluctuation.Count - 1
 
@@ -500,15 +507,16 @@ Partial Public Class dlgCheckDocWordsS
 
         '最長一致部分列を探す
         Dim lstMatchPoint = GetNearestMatrix(lstLCSMatrix, 0, New LCSPos())
-        lstLCSPos = (From p In lstMatchPoint Where p IsNot Nothing).ToList
+        ' Only the ends of the paths (nodes without children) give whole match patterns; the root
+        ' at (0,0) always has a child here, since the words share a character.
+        lstLCSPos = (From p In lstMatchPoint Where p IsNot Nothing AndAlso p.ChildList.Count = 0).ToList
 
         For Each nstLCSPos As LCSPos In lstLCSPos
             Dim lstMatchMtx As New List(Of Point)
             Dim curMatchPos As LCSPos = nstLCSPos
 
             ' Walking Parent links back and inserting at the front gives the points in
-            ' start-to-end order. Since every node is listed, paths of every length are collected,
-            ' not only the longest.
+            ' start-to-end order.
             Do While curMatchPos IsNot Nothing AndAlso curMatchPos.Pos <> New Point(0, 0)
                 lstMatchMtx.Insert(0, curMatchPos.Pos)
                 curMatchPos = curMatchPos.Parent
