@@ -3,9 +3,6 @@ Imports System.Text.RegularExpressions
 Partial Public Class dlgCheckDocWordsS
     Inherits System.Windows.Forms.Form
 
-    ''' <summary> データが存在しない時に表示するメッセージ欄テキスト </summary>
-    Const TEXT_LABEL_MSG_NO_REG_DATA As String = "抽出対象の{0}が登録されていません。" & vbCrLf &
-                                                 "左下の「{1}」ボタンより、{0}を登録してください。"
 
 
     ''' <summary>========================================================================
@@ -42,7 +39,7 @@ Partial Public Class dlgCheckDocWordsS
             Case KEY_COND_E_WORD
                 ' With no registered reference terms the grid stays empty and only the message is
                 ' shown.
-                If objClaimWI.IsExist(True) = False Then
+                If objClaimWI.dtAccept(False).Rows.Count = 0 Then
                     ' 英字用語登録データが存在しない場合は、エラーとする
                     strMsg = clsUtil.GetStringFormat(TEXT_LABEL_MSG_NO_REG_DATA, DISP_COND_E_WORD, cmdSetUp.Text)
                 Else
@@ -97,19 +94,24 @@ Partial Public Class dlgCheckDocWordsS
         'オプション条件を満たす類似リスト一覧を抽出し、LinqのOrderBy()を使用してソートする
         Dim lstSW As List(Of SimilarWordInfo) = (From sw As SimilarWordInfo In m_lstSimilarWord
                                                  Where Regex.IsMatch(sw.Word, strLength) AndAlso
-                                                      sw.Length >= intMinForCheckFluctuation
-                                                 Order By New FluctuationWordSortKey(sw.Length, sw.WordCount, sw.Word)
+                                                      sw.Word.Length >= intMinForCheckFluctuation
+                                                 Order By New FluctuationWordSortKey(sw.Word, cboSort_Fluctuation.SelectedValue)
                                                  ).ToList
 
         For i As Integer = 0 To lstSW.Count - 1
             Dim sw As SimilarWordInfo = lstSW.Item(i)
-            ' Kept entries differ only by symbols, and their reference word neither begins nor
-            ' ends with one.
+            ' Kept entries pass the option filters of the dialog (symbol-only differences, length
+            ' difference, unmatched count and part), and their reference word neither begins nor
+            ' ends with a symbol.
             Dim lstSimilarWordList As List(Of SimilarWord) = (From smw As SimilarWord In sw.SimilarWordList
-                                                              Where SameWithoutSymbol(smw) AndAlso
+                                                              Where Not (chkIgnoreUnmatchSymbol.Checked AndAlso SameWithoutSymbol(smw)) AndAlso
+                                                                    (Not chkShowWordLengthDiff.Checked OrElse smw.WordLengthDiff <= numFilterLengthDiff.Value) AndAlso
+                                                                    smw.UnMatchCount() <= numFilterMaxUnmatch.Value AndAlso
+                                                                    (Not chkUnmatchPart.Checked OrElse (rdoUnmatchFirst.Checked AndAlso smw.UnmatchFirst) OrElse
+                                                                     (rdoUnmatchMiddle.Checked AndAlso smw.UnmatchMiddle) OrElse (rdoUnmatchLast.Checked AndAlso smw.UnmatchLast)) AndAlso
                                                                     Not (IsSymbol(smw.RefWord.Substring(0, 1))) AndAlso
                                                                     Not (IsSymbol(smw.RefWord.Substring(smw.RefWord.Length - 1, 1)))
-                                                              Order By smw.Length
+                                                              Order By smw.ToString.Length
                                                               , smw.RefWord
                                                               ).ToList
 
@@ -148,6 +150,8 @@ Partial Public Class dlgCheckDocWordsS
 
         '今回分のグリッドをクリアする
         dgvFluctuation.Rows.Clear()
+        ' The marked cells belonged to the cleared rows.
+        m_lstSelectedCell.Clear()
 
         For i As Integer = 0 To lstFluctuation.Count - 1
 
@@ -395,7 +399,7 @@ Partial Public Class dlgCheckDocWordsS
             m_lstRepeat.AddRange(
                 From wgTmp As WordGridData In lstWgd
                 Where wgTmp.StartChangeChr AndAlso wgTmp.EndChangeChr
-                Select wgTmp.DispWord)
+                Select wgTmp.Word)
         End If
 
         '原稿の繰り返しを取得する
@@ -433,7 +437,7 @@ Partial Public Class dlgCheckDocWordsS
 
         ' 文書内の単位一覧を設定
         ' とりあえず単位の文字昇順、単位の小数の昇順でソート
-        m_lstUnitValue = clsPatStory_Common_BL.GetUnitInDoc(strText).OrderBy(Function(ut) ut.Unit).ThenBy(Function(ut) ut.Decimal).ToList
+        m_lstUnitValue = clsPatStory_Common_BL.GetUnitInDoc(strText).OrderBy(Function(ut) ut.Unit).ThenBy(Function(ut) ut.GetNumericValue()).ToList
 
     End Sub
 
@@ -502,16 +506,17 @@ Partial Public Class dlgCheckDocWordsS
         Next
 
         '最長一致部分列を探す
-        Dim lstMatchPoint = GetNearestMatrix(lstLCSMatrix, 0, New LCSPos(Nothing))
-        lstLCSPos = (From p In lstMatchPoint Where p IsNot Nothing).ToList
+        Dim lstMatchPoint = GetNearestMatrix(lstLCSMatrix, 0, New LCSPos())
+        ' Only the ends of the paths (nodes without children) give whole match patterns; the root
+        ' at (0,0) always has a child here, since the words share a character.
+        lstLCSPos = (From p In lstMatchPoint Where p IsNot Nothing AndAlso p.ChildList.Count = 0).ToList
 
         For Each nstLCSPos As LCSPos In lstLCSPos
             Dim lstMatchMtx As New List(Of Point)
             Dim curMatchPos As LCSPos = nstLCSPos
 
             ' Walking Parent links back and inserting at the front gives the points in
-            ' start-to-end order. Since every node is listed, paths of every length are collected,
-            ' not only the longest.
+            ' start-to-end order.
             Do While curMatchPos IsNot Nothing AndAlso curMatchPos.Pos <> New Point(0, 0)
                 lstMatchMtx.Insert(0, curMatchPos.Pos)
                 curMatchPos = curMatchPos.Parent
@@ -623,8 +628,8 @@ Partial Public Class dlgCheckDocWordsS
         ' 候補を取得する
         lstNearestLCSMatrix = (From lcsMtx As LCSMatrix
                                In lstMtx
-                               Where lcsMtx.X >= pParent.Pos.X AndAlso
-                                     lcsMtx.Y >= pParent.Pos.Y AndAlso
+                               Where lcsMtx.Pos.X >= pParent.Pos.X AndAlso
+                                     lcsMtx.Pos.Y >= pParent.Pos.Y AndAlso
                                      lcsMtx.Value > intCurVal
                                Order By lcsMtx.Value
                                 ).ToList

@@ -134,10 +134,10 @@ Public Class dlgSearchWordsInfoS
         ' The blank item lets rows with no condition, such as newly added ones, be shown before
         ' the user picks a condition.
         COL_EXCEPT_TYPE.Items.Add("")
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Sentence))
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Word))
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Phase))
-        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.ExceptType.Other))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Equal))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Start))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Finish))
+        COL_EXCEPT_TYPE.Items.Add(clm.GetExceptTypeName(clsPatStory_Common_BL.ClaimWordsInfo.EXCEPT_TYPE.Include))
 
         For intI = 0 To clm.dtExcept.Rows.Count - 1
             row = clm.dtExcept.Rows(intI)
@@ -146,7 +146,7 @@ Public Class dlgSearchWordsInfoS
             dgvExcept.Rows.Add(clsUtil.ConvStrToBln(CStr(row("USE"))), "" & row("WORD"), clm.GetExceptTypeName("" & row("EXCEPT_TYPE")))
         Next
         ' 受理グリッド設定
-        dt = clm(False)
+        dt = clm.dtAccept(False)
         For intI = 0 To dt.Rows.Count - 1
             row = dt.Rows(intI)
             dgvAccept.Rows.Add("" & row("WORD"))
@@ -233,13 +233,13 @@ Public Class dlgSearchWordsInfoS
             objRow = dgvExcept.Rows(intI)
             objRow.Cells(COL_WORD_EXCEPT.Index).Value = Trim("" & objRow.Cells(COL_WORD_EXCEPT.Index).Value)
             If "" & objRow.Cells(COL_WORD_EXCEPT.Index).Value = "" Then
-                ShowMsg(Me, MSG_TYPE.CheckNGInputCheck, "入力エラー", "「{0}」を入力してください。", COL_WORD_EXCEPT.HeaderText)
+                ShowMsg(Me, MSG_TYPE.WAR, "入力エラー", "「{0}」を入力してください。", COL_WORD_EXCEPT.HeaderText)
                 objRow.Cells(COL_WORD_EXCEPT.Index).Selected = True
                 Return False
             End If
             ' The blank list item maps to no type, so it is rejected here just like an empty cell.
             If clsPatStory_Common_BL.ClaimWordsInfo.GetExceptTypeByName("" & objRow.Cells(COL_EXCEPT_TYPE.Index).Value) = "" Then
-                ShowMsg(Me, MSG_TYPE.CheckNGInputCheck, "入力エラー", "「{0}」を選択してください。", COL_EXCEPT_TYPE.HeaderText)
+                ShowMsg(Me, MSG_TYPE.WAR, "入力エラー", "「{0}」を選択してください。", COL_EXCEPT_TYPE.HeaderText)
                 objRow.Cells(COL_EXCEPT_TYPE.Index).Selected = True
                 Return False
             End If
@@ -251,7 +251,7 @@ Public Class dlgSearchWordsInfoS
             objRow = dgvAccept.Rows(intI)
             objRow.Cells(COL_WORD_ACCEPT.Index).Value = Trim("" & objRow.Cells(COL_WORD_ACCEPT.Index).Value)
             If "" & objRow.Cells(COL_WORD_ACCEPT.Index).Value = "" Then
-                ShowMsg(Me, MSG_TYPE.CheckNGInputCheck, "入力エラー", "「{0}」を入力してください。", COL_WORD_ACCEPT.HeaderText)
+                ShowMsg(Me, MSG_TYPE.WAR, "入力エラー", "「{0}」を入力してください。", COL_WORD_ACCEPT.HeaderText)
                 objRow.Cells(COL_WORD_ACCEPT.Index).Selected = True
                 Return False
             End If
