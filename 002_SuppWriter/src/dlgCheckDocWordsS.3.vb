@@ -428,7 +428,7 @@ Partial Public Class dlgCheckDocWordsS
             .DisplayMember = "NAME"
             ' Occurrence count is the default order for claim terms; if that value is not found,
             ' the first entry is used.
-            .SelectedValue = clsPatStoryW_BL.SORT_TYPE.Count
+            .SelectedValue = CInt(clsPatStoryW_BL.SORT_TYPE.Count)
 
             If (.SelectedIndex < 0) Then
                 .SelectedIndex = 0
