@@ -71,12 +71,13 @@ Partial Public Class dlgCheckDocWordsS
     Private Sub numHilightMaxCnt_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles numHilightMaxCnt.ValueChanged
         Try
             If (Me.m_blnLoaded = True) Then
-                ' Recolours the rows for the new maximum count, then stores the typed text under
-                ' MINOR_WORD_HILIGHT_MAX_COUNT for the next time the dialog opens.
+                ' Recolours the rows for the new maximum count, then stores it under
+                ' MINOR_WORD_HILIGHT_MAX_COUNT for the next time the dialog opens (the box's text is
+                ' updated only after this event).
                 Me.SetGridRowBackColor()
 
                 ''最多使用語句数を記録し次回起動時に反映する
-                m_htParaUser.Item("MINOR_WORD_HILIGHT_MAX_COUNT") = numHilightMaxCnt.Text
+                m_htParaUser.Item("MINOR_WORD_HILIGHT_MAX_COUNT") = CStr(numHilightMaxCnt.Value)
             End If
         Catch ex As Exception
             clsPatStory_Msg.ShowErr(Me, "dlgCheckSpecWord.numHilightMaxCnt_ValueChanged", ex)
