@@ -319,7 +319,8 @@ Partial Public Class dlgCheckDocWordsS
         ' チェック条件が設定されている時は、条件に合致するものを抽出する
         '   → チェック条件の入力がない場合、追加条件なしとする
         If chkIgnore1ChrRepeat.Checked Then
-            lstRep = m_lstRepeat.Where(Function(r) r.Length > 1).ToList
+            ' An entry holds both copies, so a one-character repeat (ああ) is two characters long.
+            lstRep = m_lstRepeat.Where(Function(r) r.Length > 2).ToList
         Else
             lstRep = m_lstRepeat
         End If
