@@ -92,8 +92,10 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
+        ''' <summary>As in Word, a closed window's document can no longer be reached.</summary>
         Public ReadOnly Property Document As Document
             Get
+                If m_closing Then Throw New System.Runtime.InteropServices.COMException("The object has been deleted.")
                 Return m_doc
             End Get
         End Property
