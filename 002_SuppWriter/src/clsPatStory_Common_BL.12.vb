@@ -333,8 +333,8 @@ Partial Public Class clsPatStory_Common_BL
 
         Private Sub KeepHistory()
             ' Walks backwards so that RemoveAt does not shift entries still to be visited; when
-            ' Count is below KEEP_MAX_COUNT the loop body never runs.
-            For intIdx As Integer = m_lstKeyWords.Count - 1 To KEEP_MAX_COUNT - 1 Step -1
+            ' Count is at most KEEP_MAX_COUNT the loop body never runs.
+            For intIdx As Integer = m_lstKeyWords.Count - 1 To KEEP_MAX_COUNT Step -1
                 m_lstKeyWords.RemoveAt(intIdx)
             Next
         End Sub
