@@ -98,6 +98,7 @@ Public Class TemplateTests
         Dim hist As String = IO.Path.Combine(clsUtil.GetLocalAppPath(""), "hist_tmp.xml")
         Dim histSaved As Byte() = If(IO.File.Exists(hist), IO.File.ReadAllBytes(hist), Nothing)
         Dim copy As String = IO.Path.Combine(clsUtil.GetAppUserPath(""), "search_tmp", "建物賃貸借契約書.docx")
+        Dim hadFolder As Boolean = IO.Directory.Exists(IO.Path.GetDirectoryName(copy))
         Dim app As New Word.Application()
         Dim doc As Word.Document = app.Documents.Add()
         Dim started As Host.Program.StartedAddIn = Host.Program.Start(app, doc)
@@ -148,7 +149,7 @@ Public Class TemplateTests
             Next
             DirectCast(started.AddIn, Microsoft.Office.Tools.IHostedAddIn).Shutdown()
             If histSaved Is Nothing Then IO.File.Delete(hist) Else IO.File.WriteAllBytes(hist, histSaved)
-            IO.File.Delete(copy)
+            If hadFolder Then IO.File.Delete(copy) Else IO.Directory.Delete(IO.Path.GetDirectoryName(copy), True)
         End Try
     End Sub
 
