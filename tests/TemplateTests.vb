@@ -6,7 +6,7 @@ Imports Word = Microsoft.Office.Interop.Word
 
 Public Class TemplateTests
 
-    ''' <summary>Runs act on each new form (other than Word's windows) that opens while body runs.</summary>
+    ''' <summary>Runs act (posted, so a modal dialog it opens never blocks the timer) on each form that opens while body runs.</summary>
     Private Shared Sub WithForms(act As Action(Of Form), body As Action)
         Dim seen As New HashSet(Of Form)
         Dim failure As Exception = Nothing
