@@ -564,12 +564,14 @@ Partial Public Class clsPatStoryW_BL
         End Sub
         Private Sub dlg_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
             ' A user close is cancelled and routed through CloseForm, which sets m_blnClosing and
-            ' closes again. Only that second pass raises FormClosing to listeners.
+            ' closes again once this close has ended (a form closed again from its own FormClosing
+            ' may be disposed without raising it again). Only that second pass raises FormClosing
+            ' to listeners.
             If m_blnClosing = True Then
                 RaiseEvent FormClosing(Me, e)
             Else
                 e.Cancel = True
-                CloseForm()
+                m_dlg.BeginInvoke(New MethodInvoker(AddressOf CloseForm))
             End If
         End Sub
         Private Sub dlg_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs)
