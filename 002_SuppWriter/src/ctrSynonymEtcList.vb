@@ -198,7 +198,9 @@ Public Class ctrSynonymEtcList
 
     Private Function CreateGroupID() As String
         Dim blnSynonym As Boolean = (KeyWordType = SynonymEtcChecker.KEYWORD_TYPE.Synonym)
-        Return SynonymEtcChecker.CreateUserGroupID(m_intNextGrpIdx)
+        ' Each group added before the next save takes a number of its own.
+        m_intNextGrpIdx += 1
+        Return SynonymEtcChecker.CreateUserGroupID(m_intNextGrpIdx - 1)
     End Function
 
     Private Function GetFilteredCheckWordsList() As List(Of SynonymEtcCheckWords)
