@@ -628,14 +628,16 @@ Public Class dlgBatchCheckResultW
             .DocumentName = "警告メッセージリスト"
             ' Margins are in hundredths of an inch, so 59 is about 15 mm on each side.
             .DefaultPageSettings.Margins = New Margins(59, 59, 59, 59)
-            ' The first A4 size the printer offers becomes the default; if it offers none, the
-            ' printer's default paper stays.
-            For Each ps As System.Drawing.Printing.PaperSize In .PrinterSettings.PaperSizes
-                If ps.Kind = Drawing.Printing.PaperKind.A4 Then
-                    .DefaultPageSettings.PaperSize = ps
-                    Exit For
-                End If
-            Next
+            ' The first A4 size the printer offers becomes the default; if it offers none, or no
+            ' printer is installed (PaperSizes would throw), the default paper stays.
+            If .PrinterSettings.IsValid Then
+                For Each ps As System.Drawing.Printing.PaperSize In .PrinterSettings.PaperSizes
+                    If ps.Kind = Drawing.Printing.PaperKind.A4 Then
+                        .DefaultPageSettings.PaperSize = ps
+                        Exit For
+                    End If
+                Next
+            End If
         End With
 
         ' txtDmy sits at y 520, below the 503-high client area, so it is not seen; it is handed to

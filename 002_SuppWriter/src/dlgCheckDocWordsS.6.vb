@@ -528,7 +528,8 @@ Partial Public Class dlgCheckDocWordsS
             Dim lstKeyWordsRange1 As List(Of Word.Range)
 
             lstKeyWordsRange1 = ClsPatStoryW_BL.GetKeyWordsRangeList(lstOrdinalExplain, lstTargetRange, False)
-            lstlstKeyWordsRange.Add(lstKeyWordsRange1.FindAll(Function(x) x IsNot lstKeyWordsRange.Find(Function(r) r Is x)))
+            ' A hit lying inside one of the other words (or the excepted ranges) is left out.
+            lstlstKeyWordsRange.Add(lstKeyWordsRange1.FindAll(Function(x) Not lstKeyWordsRange.Exists(Function(r) x.InRange(r))))
         Next
 
         Dim idx As Integer = 0
