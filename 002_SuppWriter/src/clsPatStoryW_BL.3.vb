@@ -68,7 +68,7 @@ Partial Public Class clsPatStoryW_BL
 
             '置換するワードとタグを除去したテキスト
             '一番目に書き出されたワードのKey:置換対象のワード, Value:タグを除去したテキスト
-            Dim enumSign = (lstSign.Select(Function(s) New KeyValuePair(Of String, String)(s.Text, s.ColorRemoveOtherTagText)).Distinct())
+            Dim enumSign = (lstSign.Select(Function(s) New KeyValuePair(Of String, String)(s.Word, s.Sign)).Distinct())
 
             '長いもの順
             enumSign = enumSign.OrderByDescending(Function(kv) kv.Key.Length)
@@ -503,7 +503,7 @@ Partial Public Class clsPatStoryW_BL
         Dim lstApp = drTarget.AppItemRangeList
 
         '指定アイテムが既にある場合
-        Dim iriApp = lstApp.Find(Function(iri) (iri.ItemID = strApplyType))
+        Dim iriApp = lstApp.Find(Function(iri) (iri.ID = strApplyType))
 
         Dim strInsert As String = strText
         Dim rngAppend As Word.Range = Nothing
@@ -521,7 +521,7 @@ Partial Public Class clsPatStoryW_BL
                     Dim strForward = lstItemID(idxForward)
 
                     '同じタイプがある場合
-                    Dim iriExist = lstApp.Find(Function(iri) (iri.ItemID = strForward))
+                    Dim iriExist = lstApp.Find(Function(iri) (iri.ID = strForward))
                     If iriExist IsNot Nothing Then
                         rngForward = iriExist.ItemRange
                         Exit For
