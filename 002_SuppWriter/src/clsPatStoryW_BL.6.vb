@@ -402,8 +402,8 @@ Partial Public Class clsPatStoryW_BL
             oApp.ScreenUpdating = False
             Try
                 For Each rngTgt As Range In lstTgtRange
-                    Dim rngSearch As Range = rngTgt.Duplicate
                     For Each strKeyWordOrg As String In lstKeyWord
+                        Dim rngSearch As Range = rngTgt.Duplicate
                         Dim strKeyWord As String = "" + strKeyWordOrg
                         Dim intOver As Integer = 0
                         ' Word's Find text is limited to 255 characters. Only the first 200 are
