@@ -9,16 +9,6 @@ Public Class SynonymTests
                                        "第2条　引き渡しの日は別に定める。" & vbCr
     Private Const KEY_PATH As String = "SYNONYM_ETC_DATA_PATH"
 
-    Private Shared Sub Shot(name As String)
-        For i As Integer = 1 To 10
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Next
-        Using p = Process.Start("import", "-window root /tmp/" & name & ".png")
-            p.WaitForExit()
-        End Using
-    End Sub
-
     Private Shared Sub Invoke(target As Object, name As String, ParamArray args As Object())
         target.GetType().GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, args)
     End Sub
@@ -75,6 +65,20 @@ Public Class SynonymTests
 
     Private Shared Sub Click(btn As Control)
         btn.BeginInvoke(New MethodInvoker(AddressOf DirectCast(btn, Button).PerformClick))
+    End Sub
+
+    Private Shared Function Press(parent As Control, name As String) As Boolean
+        Click(Ctl(Of Button)(parent, name))
+        Return True
+    End Function
+
+    ''' <summary>Runs the job while a driver takes the steps: every step is taken and no dialog is left open.</summary>
+    Private Shared Sub RunWith(job As Action, ParamArray steps As Func(Of Form, Boolean)())
+        Using drv As New Driver(steps)
+            job()
+            Assert.Empty(drv.Log)
+            Assert.True(drv.Done)
+        End Using
     End Sub
 
     ''' <summary>Mono's message box: its text, and the answer given by closing it.</summary>
@@ -134,7 +138,6 @@ Public Class SynonymTests
 
             ' A double-click on the row colours each spelling with its own colour and goes to the first hit.
             Invoke(dlg, "dgvMsg_CellMouseDoubleClick", grid, New DataGridViewCellMouseEventArgs(0, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0)))
-            Shot("syn_shown")
             Dim posA As Integer = DOC_TEXT.IndexOf("引渡し"), posB As Integer = DOC_TEXT.IndexOf("引き渡し")
             Dim rngA = doc.Range(posA, posA + 3), rngB = doc.Range(posB, posB + 4)
             Assert.NotEqual(Word.WdColor.wdColorAutomatic, rngA.Shading.BackgroundPatternColor)
@@ -188,7 +191,6 @@ Public Class SynonymTests
             doc2.Content.Text = "本契約は甲乙間で締結する。" & vbCr
             Invoke(rbn, "cmdCheckAntonym_Click", Nothing, Nothing)
             Invoke(rbn, "cmdCheckSynonym_Click", Nothing, Nothing)
-            Shot("ant_none")
             Dim dlgs = Application.OpenForms.OfType(Of dlgBatchCheckResultW)().Where(Function(f) f.WordWindow Is doc2.ActiveWindow).ToList()
             Assert.Equal({"検出された対義語はありません。", "検出された表記ゆらぎはありません。"}, dlgs.Select(Function(f) Ctl(Of Label)(f, "lblMsg").Text))
             Assert.All(dlgs, Sub(f) Assert.False(Ctl(Of DataGridView)(f, "dgvMsg").Visible))
@@ -207,6 +209,9 @@ Public Class SynonymTests
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "syn" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
         Dim path As String = IO.Path.Combine(dir, "賃料.scfg")
+        ' Mono's file dialog starts on the desktop folder and refuses to save while that folder is missing.
+        Dim desktop As String = Environment.GetEnvironmentVariable("XDG_DESKTOP_DIR")
+        Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", dir)
         Try
             Dim rbn = started.Ribbons.OfType(Of rbnSpw)().Single()
             Dim checkFinds = Function() As IEnumerable(Of String)
@@ -214,83 +219,58 @@ Public Class SynonymTests
                                  Application.DoEvents()
                                  Return Messages(Result("dlgCheckSynonym")).ToList()
                              End Function
-            Dim log As New List(Of String)
+            Dim openSetup As Action = Sub() Invoke(rbn, "cmdSynonymEtcSetup_Click", Nothing, Nothing)
             Dim setup = Function(f As Form) TypeOf f Is dlgCheckSynonymEtcSetUp
             Dim edit = Function(f As Form, words As String) As Boolean
                            If Not TypeOf f Is dlgEditSynonymEtcWords Then Return False
                            Ctl(Of TextBox)(f, "txtWords").Text = words
-                           Click(Ctl(Of Button)(f, "cmdOK"))
-                           Return True
+                           Return Press(f, "cmdOK")
                        End Function
+            Dim closeShowing = Function(f As Form, file As String) setup(f) AndAlso Ctl(Of Label)(f, "lblFile").Text = file AndAlso Press(f, "cmdClose")
+            Dim log As New List(Of String)
 
-            ' 追加: one word is refused, two are a group; 閉じる with the edit asks first (No keeps it);
-            ' 名前を付けて保存 writes the .scfg and closes.
-            Using drv As New Driver(
-                    Function(f) setup(f) AndAlso Click2(Ctl(Of Control)(f, "ctrSynonym"), "cmdAdd"),
+            ' 追加: one word is refused, two are a group (twice); 閉じる with the edits asks first (No keeps
+            ' them); 名前を付けて保存 writes the .scfg, remembers it and closes.
+            RunWith(openSetup,
+                    Function(f) setup(f) AndAlso Press(Ctl(Of Control)(f, "ctrSynonym"), "cmdAdd"),
                     Function(f) edit(f, "賃料"),
                     Function(f) Answer(f, "確認", DialogResult.OK, log),
                     Function(f) edit(f, "賃料 借賃"),
-                    Function(f) setup(f) AndAlso Click2(Ctl(Of Control)(f, "ctrSynonym"), "cmdAdd"),
+                    Function(f) setup(f) AndAlso Press(Ctl(Of Control)(f, "ctrSynonym"), "cmdAdd"),
                     Function(f) edit(f, "解除" & vbCrLf & "解約"),
                     Function(f)
                         If Not setup(f) Then Return False
                         log.Add(String.Join("/", Ctl(Of DataGridView)(Ctl(Of Control)(f, "ctrSynonym"), "dgvKeyWordList").Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells(1).Value.ToString())))
-                        Click(Ctl(Of Button)(f, "cmdClose"))
-                        Return True
+                        Return Press(f, "cmdClose")
                     End Function,
                     Function(f) Answer(f, "確認", DialogResult.No, log),
-                    Function(f) setup(f) AndAlso Click2(f, "cmdSaveAs"),
+                    Function(f) setup(f) AndAlso Press(f, "cmdSaveAs"),
                     Function(f) ChooseFile(f, path))
-                Invoke(rbn, "cmdSynonymEtcSetup_Click", Nothing, Nothing)
-                Assert.Empty(drv.Log)
-                Assert.True(drv.Done)
-            End Using
             Assert.Equal("少なくとも2つ以上の表記ゆらぎキーワードを入力してください。", log(0))
             Assert.EndsWith("/賃料，借賃/解除，解約", log(1))
             Assert.Equal("編集内容は破棄されます。" & vbCrLf & "よろしいですか？", log(2))
             Assert.True(IO.File.Exists(path))
-            Assert.Equal(path, m_htParaUser("SYNONYM_ETC_DATA_PATH"))
             Assert.Equal(path, clsUtil.GetAppUserPara("")(KEY_PATH))
             Assert.Equal({"引き渡し，引渡し", "賃料，借賃", "解除，解約"}, checkFinds())
 
-            ' 新規 goes back to the shipped groups and forgets the file.
-            Using drv As New Driver(
-                    Function(f) setup(f) AndAlso Click2(f, "cmdCreateNew"),
-                    Function(f)
-                        If Not setup(f) OrElse Ctl(Of Label)(f, "lblFile").Text <> "（新規）" Then Return False
-                        Click(Ctl(Of Button)(f, "cmdClose"))
-                        Return True
-                    End Function)
-                Invoke(rbn, "cmdSynonymEtcSetup_Click", Nothing, Nothing)
-                Assert.True(drv.Done)
-            End Using
-            Assert.Null(m_htParaUser("SYNONYM_ETC_DATA_PATH"))
+            ' 新規 goes back to the shipped groups and forgets the file; 設定ファイルの切替 opens it again.
+            RunWith(openSetup,
+                    Function(f) setup(f) AndAlso Press(f, "cmdCreateNew"),
+                    Function(f) closeShowing(f, "（新規）"))
+            Assert.Null(m_htParaUser(KEY_PATH))
             Assert.Equal({"引き渡し，引渡し"}, checkFinds())
-
-            ' 設定ファイルの切替 opens the .scfg again.
-            Using drv As New Driver(
-                    Function(f) setup(f) AndAlso Click2(f, "cmdSelectFile"),
+            RunWith(openSetup,
+                    Function(f) setup(f) AndAlso Press(f, "cmdSelectFile"),
                     Function(f) ChooseFile(f, path),
-                    Function(f)
-                        If Not setup(f) OrElse Ctl(Of Label)(f, "lblFile").Text <> path Then Return False
-                        Click(Ctl(Of Button)(f, "cmdClose"))
-                        Return True
-                    End Function)
-                Invoke(rbn, "cmdSynonymEtcSetup_Click", Nothing, Nothing)
-                Assert.True(drv.Done)
-            End Using
-            Assert.Equal(path, m_htParaUser("SYNONYM_ETC_DATA_PATH"))
+                    Function(f) closeShowing(f, path))
+            Assert.Equal(path, m_htParaUser(KEY_PATH))
             Assert.Equal({"引き渡し，引渡し", "賃料，借賃", "解除，解約"}, checkFinds())
         Finally
             StopAll(started, app, saved)
+            Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", desktop)
             IO.Directory.Delete(dir, True)
         End Try
     End Sub
-
-    Private Shared Function Click2(parent As Control, name As String) As Boolean
-        Click(Ctl(Of Button)(parent, name))
-        Return True
-    End Function
 
     <Fact>
     Public Sub CheckWords_LongestWordFirst_TwoWordsNeeded_ContainedGroupDropped_NumberPairs()
