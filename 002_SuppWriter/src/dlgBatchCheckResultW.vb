@@ -297,9 +297,10 @@ Public Class dlgBatchCheckResultW
                 intIdx += intVal
                 If intIdx < 0 OrElse intIdx >= intMaxRow Then Exit Sub
             End If
-            ' Selecting one cell selects the whole row because of FullRowSelect. With no
+            ' Making one cell current selects its whole row, and only it, because of FullRowSelect
+            ' (setting the cell's Selected leaves the row unselected on some runtimes). With no
             ' selection, either button opens the first row.
-            dgvMsg.Rows(intIdx).Cells(COL_MSG.Index).Selected = True
+            dgvMsg.CurrentCell = dgvMsg.Rows(intIdx).Cells(COL_MSG.Index)
             ShowWarnDoc(intIdx)
         Catch ex As Exception
             clsPatStory_Msg.ShowErr(Me, "dlgBatchCheckResultW.cmdPrevNextRow_Click", ex)
@@ -394,7 +395,7 @@ Public Class dlgBatchCheckResultW
                 ' A right click selects the row under the pointer, so the context menu acts on
                 ' that row and not on the previous selection.
                 dgvMsg.ClearSelection()
-                dgvMsg.Rows(e.RowIndex).Cells(COL_MSG.Index).Selected = True
+                dgvMsg.CurrentCell = dgvMsg.Rows(e.RowIndex).Cells(COL_MSG.Index)
             End If
         Catch ex As Exception
             clsPatStory_Msg.ShowErr(Me, "dlgBatchCheckResultW.dgvMsg_CellMouseDown", ex)
