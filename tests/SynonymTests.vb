@@ -6,7 +6,8 @@ Imports Word = Microsoft.Office.Interop.Word
 Public Class SynonymTests
 
     Private Const DOC_TEXT As String = "第1条　貸主は借主に本物件を引渡し、借主はこれを受け取る。" & vbCr &
-                                       "第2条　引き渡しの日は別に定める。" & vbCr
+                                       "第2条　引き渡しの日は別に定める。" & vbCr &
+                                       "第3条　取消しは書面で行い、取り消しの効力は通知の日に生じる。" & vbCr
     Private Const KEY_PATH As String = "SYNONYM_ETC_DATA_PATH"
 
     Private Shared Sub Invoke(target As Object, name As String, ParamArray args As Object())
@@ -124,7 +125,7 @@ Public Class SynonymTests
     End Function
 
     <Fact>
-    Public Sub CheckSynonym_ListsGroup_ShowColoursEachSpelling_PrevNextMove_CloseRestores()
+    Public Sub CheckSynonym_ListsGroups_RowShownInColours_HitsAndRowsStepped_CloseRestores()
         Dim doc As Word.Document = Nothing, saved As Object = Nothing
         Dim started = StartOn(DOC_TEXT, doc, saved)
         Dim app As Word.Application = doc.Application
@@ -133,42 +134,47 @@ Public Class SynonymTests
             Invoke(rbn, "cmdCheckSynonym_Click", Nothing, Nothing)
             Dim dlg = Result("dlgCheckSynonym")
             Assert.Equal("以下の表記ゆらぎが本文より検出されました。確認してください。", Ctl(Of Label)(dlg, "lblMsg").Text)
-            Assert.Equal({"引き渡し，引渡し"}, Messages(dlg))
+            Assert.Equal({"引き渡し，引渡し", "取り消し，取消し"}, Messages(dlg))
             Dim grid = Ctl(Of DataGridView)(dlg, "dgvMsg")
+            Dim at = Function(word As String) doc.Range(DOC_TEXT.IndexOf(word), DOC_TEXT.IndexOf(word) + word.Length)
+            Dim rngA = at("引渡し"), rngB = at("引き渡し"), rngC = at("取消し")
+            Dim plain = Function(r As Word.Range) r.Shading.BackgroundPatternColor = Word.WdColor.wdColorAutomatic
 
-            ' A double-click on the row colours each spelling with its own colour and goes to the first hit.
+            ' A double-click colours each spelling with its own colour and goes to the first hit.
             Invoke(dlg, "dgvMsg_CellMouseDoubleClick", grid, New DataGridViewCellMouseEventArgs(0, 0, 1, 1, New MouseEventArgs(MouseButtons.Left, 2, 1, 1, 0)))
-            Dim posA As Integer = DOC_TEXT.IndexOf("引渡し"), posB As Integer = DOC_TEXT.IndexOf("引き渡し")
-            Dim rngA = doc.Range(posA, posA + 3), rngB = doc.Range(posB, posB + 4)
-            Assert.NotEqual(Word.WdColor.wdColorAutomatic, rngA.Shading.BackgroundPatternColor)
-            Assert.NotEqual(Word.WdColor.wdColorAutomatic, rngB.Shading.BackgroundPatternColor)
+            Assert.False(plain(rngA) OrElse plain(rngB))
             Assert.NotEqual(rngA.Shading.BackgroundPatternColor, rngB.Shading.BackgroundPatternColor)
-            Assert.Equal(posA, doc.ActiveWindow.Selection.Start)
+            Assert.Equal(rngA.Start, doc.ActiveWindow.Selection.Start)
             ' 次≫ and ≪前 step between the hits and wrap around.
             Ctl(Of Button)(dlg, "cmdNext").PerformClick()
-            Assert.Equal(posB, doc.ActiveWindow.Selection.Start)
+            Assert.Equal(rngB.Start, doc.ActiveWindow.Selection.Start)
             Ctl(Of Button)(dlg, "cmdNext").PerformClick()
-            Assert.Equal(posA, doc.ActiveWindow.Selection.Start)
+            Assert.Equal(rngA.Start, doc.ActiveWindow.Selection.Start)
             Ctl(Of Button)(dlg, "cmdPrev").PerformClick()
-            Assert.Equal(posB, doc.ActiveWindow.Selection.Start)
+            Assert.Equal(rngB.Start, doc.ActiveWindow.Selection.Start)
 
-            ' A second run on the window replaces the dialog; closing the old one restored the colours.
+            ' ↓次行 shows the next group instead; a right-click and the menu show the first again.
+            Ctl(Of Button)(dlg, "cmdNextRow").PerformClick()
+            Assert.Equal(1, grid.SelectedRows.Cast(Of DataGridViewRow)().Single().Index)
+            Assert.True(plain(rngA) AndAlso Not plain(rngC))
+            Invoke(dlg, "dgvMsg_CellMouseDown", grid, New DataGridViewCellMouseEventArgs(0, 0, 1, 1, New MouseEventArgs(MouseButtons.Right, 1, 1, 1, 0)))
+            DirectCast(grid.ContextMenuStrip.Items("cmiShowWarnForm"), ToolStripMenuItem).PerformClick()
+            Assert.True(plain(rngC) AndAlso Not plain(rngA))
+
+            ' 閉じる puts the colours back.
+            Ctl(Of Button)(dlg, "cmdClose").PerformClick()
+            Assert.True(dlg.IsDisposed)
+            Assert.True(plain(rngA) AndAlso plain(rngB))
+
+            ' A second run on the window closes the first dialog, which puts its colours back too.
+            Invoke(rbn, "cmdCheckSynonym_Click", Nothing, Nothing)
+            dlg = Result("dlgCheckSynonym")
+            Invoke(dlg, "ShowWarnDoc", 0)
             Invoke(rbn, "cmdCheckSynonym_Click", Nothing, Nothing)
             Application.DoEvents()
             Assert.True(dlg.IsDisposed)
-            Assert.Equal(Word.WdColor.wdColorAutomatic, rngA.Shading.BackgroundPatternColor)
-            dlg = Result("dlgCheckSynonym")
-
-            ' The context menu opens the row too; 閉じる puts the colours back.
-            grid = Ctl(Of DataGridView)(dlg, "dgvMsg")
-            grid.Rows(0).Selected = True
-            Dim menu = DirectCast(grid.ContextMenuStrip.Items("cmiShowWarnForm"), ToolStripMenuItem)
-            menu.PerformClick()
-            Assert.NotEqual(Word.WdColor.wdColorAutomatic, rngB.Shading.BackgroundPatternColor)
-            Ctl(Of Button)(dlg, "cmdClose").PerformClick()
-            Assert.True(dlg.IsDisposed)
-            Assert.Equal(Word.WdColor.wdColorAutomatic, rngA.Shading.BackgroundPatternColor)
-            Assert.Equal(Word.WdColor.wdColorAutomatic, rngB.Shading.BackgroundPatternColor)
+            Assert.True(plain(rngA) AndAlso plain(rngB))
+            Assert.Single(Application.OpenForms.OfType(Of dlgBatchCheckResultW)())
         Finally
             StopAll(started, app, saved)
         End Try
@@ -204,7 +210,7 @@ Public Class SynonymTests
     <Fact>
     Public Sub SynonymEtcSetup_AddedGroupSavedAsScfg_UsedByNextCheck_NewAndSwitchChangeIt()
         Dim doc As Word.Document = Nothing, saved As Object = Nothing
-        Dim started = StartOn(DOC_TEXT & "第3条　賃料は月末に、借賃は前払とする。" & vbCr & "第4条　解除又は解約の通知は書面による。" & vbCr, doc, saved)
+        Dim started = StartOn(DOC_TEXT & "第4条　賃料は月末に、借賃は前払とする。" & vbCr & "第5条　解除又は解約の通知は書面による。" & vbCr, doc, saved)
         Dim app As Word.Application = doc.Application
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "syn" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
@@ -251,20 +257,20 @@ Public Class SynonymTests
             Assert.Equal("編集内容は破棄されます。" & vbCrLf & "よろしいですか？", log(2))
             Assert.True(IO.File.Exists(path))
             Assert.Equal(path, clsUtil.GetAppUserPara("")(KEY_PATH))
-            Assert.Equal({"引き渡し，引渡し", "賃料，借賃", "解除，解約"}, checkFinds())
+            Assert.Equal({"引き渡し，引渡し", "取り消し，取消し", "賃料，借賃", "解除，解約"}, checkFinds())
 
             ' 新規 goes back to the shipped groups and forgets the file; 設定ファイルの切替 opens it again.
             RunWith(openSetup,
                     Function(f) setup(f) AndAlso Press(f, "cmdCreateNew"),
                     Function(f) closeShowing(f, "（新規）"))
             Assert.Null(m_htParaUser(KEY_PATH))
-            Assert.Equal({"引き渡し，引渡し"}, checkFinds())
+            Assert.Equal({"引き渡し，引渡し", "取り消し，取消し"}, checkFinds())
             RunWith(openSetup,
                     Function(f) setup(f) AndAlso Press(f, "cmdSelectFile"),
                     Function(f) ChooseFile(f, path),
                     Function(f) closeShowing(f, path))
             Assert.Equal(path, m_htParaUser(KEY_PATH))
-            Assert.Equal({"引き渡し，引渡し", "賃料，借賃", "解除，解約"}, checkFinds())
+            Assert.Equal({"引き渡し，引渡し", "取り消し，取消し", "賃料，借賃", "解除，解約"}, checkFinds())
         Finally
             StopAll(started, app, saved)
             Environment.SetEnvironmentVariable("XDG_DESKTOP_DIR", desktop)
