@@ -134,7 +134,13 @@ Namespace Microsoft.Office.Interop.Word
             Return strRep.Replace("^p", vbCr).Replace("^t", vbTab).Replace("^l", ChrW(11)).Replace("^^", "^")
         End Function
 
-        ''' <summary>Full-width ASCII and the ideographic space read as their half-width forms (MatchByte off).</summary>
+        ''' <summary>Half-width katakana and its voicing marks (U+FF61 to U+FF9F) in full width, one for one.</summary>
+        Private Const KANA_FULL As String = "。「」、・ヲァィゥェォャュョッーアイウエオカキクケコサシスセソタチツテトナニヌネノハヒフヘホマミムメモヤユヨラリルレロワン゛゜"
+
+        ''' <summary>
+        ''' Full-width ASCII and the ideographic space read as their half-width forms, half-width katakana
+        ''' as full width (MatchByte off).
+        ''' </summary>
         Private Shared Function FoldWidth(str As String) As String
             Dim a As Char() = str.ToCharArray()
             For i As Integer = 0 To a.Length - 1
@@ -143,9 +149,20 @@ Namespace Microsoft.Office.Interop.Word
                     a(i) = ChrW(c - &HFEE0)
                 ElseIf c = &H3000 Then
                     a(i) = " "c
+                ElseIf c >= &HFF61 AndAlso c <= &HFF9F Then
+                    a(i) = KANA_FULL(c - &HFF61)
                 End If
             Next
             Return New String(a)
+        End Function
+
+        ''' <summary>A voiced katakana of the pattern also matches its letter and voicing mark, as folded half-width text holds it.</summary>
+        Private Shared Function VoicedEither(pat As String) As String
+            Return Regex.Replace(pat, "[ガ-ヴ]", Function(m)
+                                                     Dim d As String = m.Value.Normalize(NormalizationForm.FormD)
+                                                     If d.Length <> 2 Then Return m.Value
+                                                     Return "(?:" & m.Value & "|" & d(0) & If(d(1) = ChrW(&H3099), "゛", "゜") & ")"
+                                                 End Function)
         End Function
 
         Private Function BuildRegex() As Regex
@@ -155,7 +172,7 @@ Namespace Microsoft.Office.Interop.Word
                 pat = WildcardToRegex(Text)
             Else
                 If Not MatchCase Then opt = opt Or RegexOptions.IgnoreCase
-                pat = LiteralToRegex(If(MatchByte, Text, FoldWidth(Text)))
+                pat = If(MatchByte, LiteralToRegex(Text), VoicedEither(LiteralToRegex(FoldWidth(Text))))
                 If MatchWholeWord Then pat = "\b" & pat & "\b"
             End If
             Return New Regex(pat, opt)
