@@ -1365,6 +1365,17 @@ Public Class ctrRefWordsS
 
     End Sub
 
+    ''' <summary>
+    ''' Some grids toggle a check box cell without marking it dirty, so the handler below never
+    ''' commits it. The click commits a toggled value that is not committed yet.
+    ''' </summary>
+    Private Sub dgvWord_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles dgvWord.CellContentClick
+        Dim cel As DataGridViewCell = dgvWord.CurrentCell
+        If e.ColumnIndex = COL_HILIGHT.Index AndAlso cel IsNot Nothing AndAlso CBool(cel.EditedFormattedValue) <> CBool(cel.Value) Then
+            dgvWord.EndEdit()
+        End If
+    End Sub
+
     Private Sub dgvWord_CurrentCellDirtyStateChanged(sender As Object, e As System.EventArgs) Handles dgvWord.CurrentCellDirtyStateChanged
         If dgvWord.IsCurrentCellDirty Then
 
