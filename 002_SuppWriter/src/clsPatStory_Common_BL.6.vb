@@ -118,7 +118,7 @@ Partial Public Class clsPatStory_Common_BL
             '漢字の場合は前後の文字と連結して新規の抽出単語として扱わないように、許容する単語は文字数の長い順に処理
             drExcept = (From objRow In dtExcept.Rows
                         Select dr = DirectCast(objRow, DataRow)
-                        Where Regex.IsMatch("" & dr.Item(KEY_WORD), "[\p{IsCJKUnifiedIdeographs}]+")
+                        Where Regex.IsMatch("" & dr.Item(KEY_WORD), "[\p{IsCJKUnifiedIdeographs}]+") AndAlso clsUtil.ConvStrToBln(dr.Item(KEY_USE))
                         Order By CStr(dr.Item(KEY_WORD)).Length Descending).ToArray
 
             idxWd = 0
