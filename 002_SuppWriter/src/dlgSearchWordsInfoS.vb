@@ -110,6 +110,14 @@ Public Class dlgSearchWordsInfoS
 
     End Sub
 
+    Private Sub dgvExcept_CellBeginEdit(sender As Object, e As DataGridViewCellCancelEventArgs) Handles dgvExcept.CellBeginEdit
+        ' Mono gives a row's combo cell the column's conditions only once the cell's Items is read;
+        ' unread, the editor opens empty and leaving it blanks the row's condition.
+        If e.ColumnIndex = COL_EXCEPT_TYPE.Index Then
+            Dim objItems As DataGridViewComboBoxCell.ObjectCollection = CType(dgvExcept.Rows(e.RowIndex).Cells(e.ColumnIndex), DataGridViewComboBoxCell).Items
+        End If
+    End Sub
+
     Private Sub SetInit(strDocText As String)
         Dim clm As New clsPatStory_Common_BL.ClaimWordsInfo(True)
         Dim dt As System.Data.DataTable
