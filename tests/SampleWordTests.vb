@@ -146,7 +146,7 @@ Public Class SampleWordTests
                     Assert.Equal({"ABC"}, ds.Tables("ACCEPT_WORDS").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("WORD"))))
                     Assert.DoesNotContain("本件", Extracted(DOC_TEXT))
 
-                    ' Opened again it shows them; unticking 本件 and deleting ABC, then キャンセル, leaves the file as it was.
+                    ' Opened again it shows them; editing, unticking 本件 and deleting ABC, then キャンセル, leaves the file as it was.
                     Dim before As Byte() = File.ReadAllBytes(XmlPath)
                     Dim shownAccept As List(Of String) = Nothing, shownType As String = Nothing, acceptLeft As Integer = -1
                     Using drv As New Driver(
@@ -154,6 +154,10 @@ Public Class SampleWordTests
                             If f.Name <> "dlgSearchWordsInfoS" Then Return False
                             Dim grid = Ctl(Of DataGridView)(f, "dgvExcept")
                             Dim r = grid.Rows.Cast(Of DataGridViewRow)().Single(Function(x) "" & x.Cells("COL_WORD_EXCEPT").Value = "本件")
+                            ' Editing the condition cell and leaving it keeps the condition.
+                            grid.CurrentCell = r.Cells("COL_EXCEPT_TYPE")
+                            grid.BeginEdit(True)
+                            grid.CurrentCell = r.Cells("COL_WORD_EXCEPT")
                             shownType = CStr(r.Cells("COL_EXCEPT_TYPE").Value)
                             r.Cells("COL_USE").Value = False
                             Dim acc = Ctl(Of DataGridView)(f, "dgvAccept")
