@@ -10,6 +10,8 @@ Public Class dlgWordsW
     Private m_astrWords() As String
     Public Sub New(ByVal strTitle As String, Optional ByVal strWords As String = "", Optional ByVal strExample As String = "")
         InitializeComponent()
+        ' Mono's text box shows its own menu unless this is cleared, so cmn would never open.
+        txtWords.ContextMenu = Nothing
 
         Dim strMessage As String
         If strExample = "" Then
