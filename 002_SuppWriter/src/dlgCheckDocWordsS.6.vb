@@ -528,7 +528,7 @@ Partial Public Class dlgCheckDocWordsS
             Dim lstKeyWordsRange1 As List(Of Word.Range)
 
             lstKeyWordsRange1 = ClsPatStoryW_BL.GetKeyWordsRangeList(lstOrdinalExplain, lstTargetRange, False)
-            ' Hits lying inside an excepted word's range (a longer listed word) are dropped.
+            ' A hit lying inside one of the other words (or the excepted ranges) is left out.
             lstlstKeyWordsRange.Add(lstKeyWordsRange1.FindAll(Function(x) Not lstKeyWordsRange.Exists(Function(r) x.InRange(r))))
         Next
 
