@@ -92,6 +92,7 @@ Public Class WordCheckTests
                 ' A second click on an emptied document replaces the dialog with one of empty lists.
                 doc.Content.Text = ""
                 Raise(ribbon, "cmdCheckDocWords_Click", Nothing, Nothing)
+                Application.DoEvents()
                 Dim dlg2 = Application.OpenForms.OfType(Of dlgCheckDocWordsS)().Single()
                 Assert.NotSame(dlg, dlg2)
                 Assert.True(dlg.IsDisposed)
