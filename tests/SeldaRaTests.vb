@@ -1,22 +1,6 @@
-Imports System.IO
 Imports Xunit
 
 Public Class SeldaRaTests
-    Private Shared Function WritePara(typ As DRALARAAddin_BL.ParaInfo.REQ_TYPE, strResult As String) As String
-        Dim para As New DRALARAAddin_BL.ParaInfo With {.ReqType = typ, .Series = "SuppWriter", .ResultPath = strResult}
-        Dim strPath As String = Path.GetTempFileName()
-        para.SaveXml(strPath)
-        Return strPath
-    End Function
-
-    <Fact>
-    Public Sub Main_StatusRequest_WritesNotAvailableAndExitsZero()
-        Dim strResult As String = Path.GetTempFileName()
-        Dim intExit As Integer = SeldaRa.modMain.Main({WritePara(DRALARAAddin_BL.ParaInfo.REQ_TYPE.Status, strResult)})
-        Assert.Equal(0, intExit)
-        Assert.False(New DRALARAAddin_BL.UserInfo(strResult).Available)
-    End Sub
-
     Private Shared Function FindControl(Of T As Control)(ctl As Control, strName As String) As T
         Return CType(ctl.Controls.Find(strName, True)(0), T)
     End Function

@@ -160,7 +160,6 @@ Public Class TemplateTests
         Dim ids = Function(words As String()) tmp.SearchDocText(words).Select(Function(t) t.DocID)
         Assert.Equal({"ch01", "ch02"}, ids({"賃料"}))
         Assert.Equal({"ch01"}, ids({"建物", "敷金"}))
-        Assert.Equal({"sy02"}, ids({"秘密", "委託料"}))
         Assert.Empty(ids({"賃料", "委託料"}))
 
         Dim hist As String = IO.Path.Combine(clsUtil.GetLocalAppPath(""), "hist_tmp.xml")

@@ -1,4 +1,3 @@
-Imports System.IO
 Imports Microsoft.Win32
 
 ''' <summary>

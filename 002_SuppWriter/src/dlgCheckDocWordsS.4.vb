@@ -184,7 +184,7 @@ Partial Public Class dlgCheckDocWordsS
 
     ''' <summary>========================================================================
     ''' 機能      : 類似用語から記号だけ異なるものを削除する
-    ''' 戻り  値  : True/False （True:残す）
+    ''' 戻り  値  : True/False （True:記号だけ異なる）
     ''' </summary>
     ''' <param name="smw">類似用語オブジェクト</param>
     Private Function SameWithoutSymbol(ByVal smw As SimilarWord) As Boolean

@@ -3,18 +3,11 @@
 Namespace Microsoft.Office.Core
 
     Public Enum MsoCTPDockPosition
-        msoCTPDockPositionLeft = 0
-        msoCTPDockPositionTop = 1
         msoCTPDockPositionRight = 2
-        msoCTPDockPositionBottom = 3
-        msoCTPDockPositionFloating = 4
     End Enum
 
     Public Enum MsoCTPDockPositionRestrict
-        msoCTPDockPositionRestrictNone = 0
-        msoCTPDockPositionRestrictNoChange = 1
         msoCTPDockPositionRestrictNoHorizontal = 2
-        msoCTPDockPositionRestrictNoVertical = 3
     End Enum
 
     ''' <summary>The custom XML parts of a document; a plain-text document holds none.</summary>

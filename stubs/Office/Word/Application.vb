@@ -23,7 +23,7 @@ Namespace Microsoft.Office.Interop.Word
 
         Public ReadOnly Property ActiveWindow As Window
             Get
-                If m_activeWin Is Nothing Then Throw New System.Runtime.InteropServices.COMException("This command is not available because no document is open.")
+                If m_activeWin Is Nothing Then Throw New System.Runtime.InteropServices.COMException("No document window is open.")
                 Return m_activeWin
             End Get
         End Property
@@ -116,26 +116,18 @@ Namespace Microsoft.Office.Interop.Word
         End Function
     End Class
 
-    ''' <summary>Custom undo records: the name and nesting of the one being recorded are held.</summary>
+    ''' <summary>Custom undo records: only whether one is being recorded is held.</summary>
     Public Class UndoRecord
         Private m_level As Integer
-        Public Property CustomRecordName As String = ""
         Public Sub StartCustomRecord(Optional Name As String = "")
-            If m_level = 0 Then CustomRecordName = Name
             m_level += 1
         End Sub
         Public Sub EndCustomRecord()
             If m_level > 0 Then m_level -= 1
-            If m_level = 0 Then CustomRecordName = ""
         End Sub
         Public ReadOnly Property IsRecordingCustomRecord As Boolean
             Get
                 Return m_level > 0
-            End Get
-        End Property
-        Public ReadOnly Property CustomRecordLevel As Integer
-            Get
-                Return m_level
             End Get
         End Property
     End Class

@@ -4,15 +4,12 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Enum WdAlertLevel
         wdAlertsNone = 0
-        wdAlertsMessageBox = -2
         wdAlertsAll = -1
     End Enum
 
     Public Enum WdBreakType
-        wdSectionBreakNextPage = 2
         wdLineBreak = 6
         wdPageBreak = 7
-        wdColumnBreak = 8
     End Enum
 
     Public Enum WdCollapseDirection
@@ -23,12 +20,10 @@ Namespace Microsoft.Office.Interop.Word
     ''' <summary>Colours as BGR integers, as Word gives them.</summary>
     Public Enum WdColor
         wdColorAutomatic = -16777216
-        wdColorBlack = 0
         wdColorRed = &HFF
         wdColorYellow = &HFFFF
         wdColorLightOrange = &H99FF
         wdColorLime = &HCC99
-        wdColorBrightGreen = &HFF00
         wdColorAqua = &HCCCC33
         wdColorGray40 = &H999999
         wdColorLavender = &HFF99CC
@@ -39,31 +34,14 @@ Namespace Microsoft.Office.Interop.Word
         wdColorPlum = &H663399
         wdColorSeaGreen = &H669933
         wdColorTurquoise = &HFFFF00
-        wdColorBlue = &HFF0000
-        wdColorWhite = &HFFFFFF
         wdUndefined = 9999999
     End Enum
 
     Public Enum WdColorIndex
-        wdByAuthor = -1
         wdAuto = 0
         wdNoHighlight = 0
-        wdBlack = 1
         wdBlue = 2
-        wdTurquoise = 3
         wdBrightGreen = 4
-        wdPink = 5
-        wdRed = 6
-        wdYellow = 7
-        wdWhite = 8
-        wdDarkBlue = 9
-        wdTeal = 10
-        wdGreen = 11
-        wdViolet = 12
-        wdDarkRed = 13
-        wdDarkYellow = 14
-        wdGray50 = 15
-        wdGray25 = 16
         wdUndefined = 9999999
     End Enum
 
@@ -79,7 +57,6 @@ Namespace Microsoft.Office.Interop.Word
     Public Enum WdFindWrap
         wdFindStop = 0
         wdFindContinue = 1
-        wdFindAsk = 2
     End Enum
 
     Public Enum WdInlineShapeType
@@ -90,22 +67,15 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
 
     Public Enum WdOrientation
-        wdOrientPortrait = 0
         wdOrientLandscape = 1
     End Enum
 
     Public Enum WdParagraphAlignment
         wdAlignParagraphLeft = 0
-        wdAlignParagraphCenter = 1
-        wdAlignParagraphRight = 2
-        wdAlignParagraphJustify = 3
     End Enum
 
     Public Enum WdRecoveryType
-        wdPasteDefault = 0
-        wdFormatOriginalFormatting = 16
         wdFormatSurroundingFormattingWithEmphasis = 20
-        wdFormatPlainText = 22
     End Enum
 
     Public Enum WdReplace
@@ -115,8 +85,6 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
 
     Public Enum WdRevisionType
-        wdNoRevision = 0
-        wdRevisionInsert = 1
         wdRevisionDelete = 2
     End Enum
 
@@ -127,19 +95,16 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
 
     Public Enum WdSaveFormat
-        wdFormatDocument = 0
         wdFormatText = 2
         wdFormatUnicodeText = 7
         wdFormatHTML = 8
         wdFormatFilteredHTML = 10
         wdFormatXMLDocument = 12
-        wdFormatDocumentDefault = 16
     End Enum
 
     Public Enum WdSaveOptions
         wdDoNotSaveChanges = 0
         wdSaveChanges = -1
-        wdPromptToSaveChanges = -2
     End Enum
 
     Public Enum WdSpecialPane
@@ -152,27 +117,14 @@ Namespace Microsoft.Office.Interop.Word
         wdSentence = 3
         wdParagraph = 4
         wdLine = 5
-        wdStory = 6
     End Enum
 
     Public Enum WdViewType
-        wdNormalView = 1
-        wdOutlineView = 2
         wdPrintView = 3
-        wdPrintPreview = 4
-        wdMasterView = 5
-        wdWebView = 6
-        wdReadingView = 7
     End Enum
 
     Public Enum WdWrapType
         wdWrapSquare = 0
-        wdWrapTight = 1
-        wdWrapThrough = 2
-        wdWrapNone = 3
-        wdWrapTopBottom = 4
-        wdWrapBehind = 5
-        wdWrapInline = 7
     End Enum
 
 End Namespace

@@ -95,7 +95,7 @@ Namespace Microsoft.Office.Interop.Word
         ''' <summary>As in Word, a closed window's document can no longer be reached.</summary>
         Public ReadOnly Property Document As Document
             Get
-                If m_closing Then Throw New System.Runtime.InteropServices.COMException("The object has been deleted.")
+                If m_closing Then Throw New System.Runtime.InteropServices.COMException("This window is closed.")
                 Return m_doc
             End Get
         End Property
