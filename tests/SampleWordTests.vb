@@ -25,40 +25,6 @@ Public Class SampleWordTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Runs steps from a timer while the code under test waits in a modal dialog: a step gets the modal
-    ''' form on top and returns True once it acted on it. Any modal form left when the steps run out is closed.
-    ''' </summary>
-    Private Class Driver
-        Implements IDisposable
-        Private ReadOnly m_timer As New Timer With {.Interval = 100}
-        Private ReadOnly m_steps As New Queue(Of Func(Of Form, Boolean))
-        Private ReadOnly m_deadline As Date = Now.AddSeconds(30)
-        Public ReadOnly Left As New List(Of String)
-
-        Public Sub New(ParamArray steps As Func(Of Form, Boolean)())
-            For Each s In steps
-                m_steps.Enqueue(s)
-            Next
-            AddHandler m_timer.Tick, AddressOf Tick
-            m_timer.Start()
-        End Sub
-
-        Private Sub Tick(sender As Object, e As EventArgs)
-            Dim top As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal AndAlso f.Visible)
-            If top Is Nothing Then Return
-            If m_steps.Count = 0 OrElse Now > m_deadline Then
-                Left.Add(top.Name & " " & top.Text)
-                top.Close()
-            ElseIf m_steps.Peek()(top) Then
-                m_steps.Dequeue()
-            End If
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            m_timer.Dispose()
-        End Sub
-    End Class
 
     Private Shared Function Ctl(Of T As Control)(parent As Control, name As String) As T
         Return DirectCast(parent.Controls.Find(name, True).Single(), T)
@@ -132,7 +98,7 @@ Public Class SampleWordTests
                         End Function,
                         Function(f) f.Name = "dlgSearchWordsInfoS" AndAlso Click(f, "cmdOK"))
                         handler.Invoke(rbn, {Nothing, Nothing})
-                        Assert.Empty(drv.Left)
+                        Assert.Empty(drv.Log)
                     End Using
 
                     Assert.Contains("乃至", shownExcept)
@@ -168,7 +134,7 @@ Public Class SampleWordTests
                             Return Click(f, "cmdCancel")
                         End Function)
                         handler.Invoke(rbn, {Nothing, Nothing})
-                        Assert.Empty(drv.Left)
+                        Assert.Empty(drv.Log)
                     End Using
                     Assert.Equal(NAME_EQUAL, shownType)
                     Assert.Equal({"ABC"}, shownAccept)
@@ -208,7 +174,7 @@ Public Class SampleWordTests
                     Using dlg As New dlgSelectE_WordsW("本件の代金。", New String() {})
                         Assert.True(dlg.NoData)
                     End Using
-                    Assert.Equal(1, drv.Left.Count)
+                    Assert.Equal(1, drv.Log.Count)
                 End Using
             End Sub)
     End Sub
