@@ -82,8 +82,8 @@ Partial Public Class dlgCheckDocWordsS
         Dim lstFluctuation As New List(Of KeyValuePair(Of String, List(Of SimilarWord)))
 
         Dim intMinForCheckFluctuation As Integer = CInt(numFilterMinLength.Value)
-        ' Limits the check to kanji, katakana or both. The anchored pattern built below requires
-        ' the whole word to be in those blocks.
+        ' While 漢字・カタカナのみ is ticked, limits the check to kanji, katakana or both. The anchored
+        ' pattern built below requires the whole word to be in those blocks.
         Dim strLength As String = IIf(rdoOnlyKanji.Checked, "\p{IsCJKUnifiedIdeographs}",
                             IIf(rdoOnlyKatakana.Checked, "\p{IsKatakana}", "\p{IsCJKUnifiedIdeographs}\p{IsKatakana}"))
 
@@ -93,7 +93,7 @@ Partial Public Class dlgCheckDocWordsS
 
         'オプション条件を満たす類似リスト一覧を抽出し、LinqのOrderBy()を使用してソートする
         Dim lstSW As List(Of SimilarWordInfo) = (From sw As SimilarWordInfo In m_lstSimilarWord
-                                                 Where Regex.IsMatch(sw.Word, strLength) AndAlso
+                                                 Where (Not chkOnlyKanjiKatakana.Checked OrElse Regex.IsMatch(sw.Word, strLength)) AndAlso
                                                       sw.Word.Length >= intMinForCheckFluctuation
                                                  Order By New FluctuationWordSortKey(sw.Word, cboSort_Fluctuation.SelectedValue)
                                                  ).ToList
