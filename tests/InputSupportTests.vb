@@ -130,6 +130,14 @@ Public Class InputSupportTests
         Assert.StartsWith("既に抽出した名称があります。", m_msgs.Single())
         Assert.True(pane.Visible)
         Assert.Equal({"本装置", "第2の部材", "固定", "固定部", "第1の部材", "端部", "固定部材", "介", "支持"}, GridNames(ctr))
+
+        ' 更新 on a selection without names: only the warning, and the list stays.
+        m_msgs.Clear()
+        m_doc.Range(3, 5).Select()
+        Find(Of Button)(ctr, "cmdRefresh").PerformClick()
+        Pump()
+        Assert.Equal({"抽出したい名称を含む本文テキストを選択してください。"}, m_msgs)
+        Assert.Equal({"本装置", "第2の部材", "固定", "固定部", "第1の部材", "端部", "固定部材", "介", "支持"}, GridNames(ctr))
     End Sub
 
     <Fact>
@@ -213,21 +221,38 @@ Public Class InputSupportTests
         Assert.Contains("固定具", GridNames(ctr))
     End Sub
 
+    ''' <summary>Posts a key's down and up messages to the Word window's text box, as the keyboard does (Mono's message queue).</summary>
+    Private Sub PressKey(key As Keys)
+        Dim box As Control = m_doc.ActiveWindow.Form.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)().Prepend(c)).OfType(Of RichTextBox)().Single()
+        Dim post As MethodInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static).First(Function(m) m.Name = "PostMessage")
+        For Each msg In {&H100, &H101}
+            post.Invoke(Nothing, {box.Handle, [Enum].ToObject(post.GetParameters()(1).ParameterType, msg), New IntPtr(key), IntPtr.Zero})
+        Next
+        Pump()
+    End Sub
+
     <Fact>
-    Public Sub Completion_BelowTheLicenceCheck_OffersListedNamesAtCaret_AndTypesTheChoice()
+    Public Sub Completion_BelowTheLicenceCheck_EnterOffersListedNamesAtCaret_TypesTheChoice_EnterNotInDocument()
         Dim ctr As ctrRefWordsS = SupportInput(0, 53)
-        m_doc.Range(105, 105).Select()
-        m_doc.ActiveWindow.Selection.TypeText("第1")
-        ' What the Enter key handler runs once the licence allows it.
-        Invoke(ctr, "InsertKeyWord")
-        Pump()
-        Dim cmn As ContextMenuStrip = Member(Of ContextMenuStrip)(Application.OpenForms.OfType(Of frmContext)().Single(), "cmn")
-        Assert.Equal({"第1の部材"}, cmn.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
-        cmn.Items(0).PerformClick()
-        cmn.Close()
-        Pump()
-        Assert.EndsWith("第2の部材は、第1の部材よりも長い。第1の部材" & vbCr, m_doc.Content.Text)
-        Assert.Empty(Application.OpenForms.OfType(Of frmContext)())
+        Dim addin As ThisAddIn_Spw = DirectCast(m_started.AddIn, ThisAddIn_Spw)
+        addin.AllowUse_SpwZ = True
+        Try
+            m_doc.Range(105, 105).Select()
+            m_doc.ActiveWindow.SetFocus()
+            m_doc.ActiveWindow.Selection.TypeText("第")
+            PressKey(Keys.D1)
+            PressKey(Keys.Enter)
+            Dim cmn As ContextMenuStrip = Member(Of ContextMenuStrip)(Application.OpenForms.OfType(Of frmContext)().Single(), "cmn")
+            Assert.Equal({"第1の部材"}, cmn.Items.Cast(Of ToolStripItem)().Select(Function(i) i.Text))
+            cmn.Items(0).PerformClick()
+            cmn.Close()
+            Pump()
+            ' The Enter that opened the list is not a paragraph mark.
+            Assert.EndsWith("第2の部材は、第1の部材よりも長い。第1の部材" & vbCr, m_doc.Content.Text)
+            Assert.Empty(Application.OpenForms.OfType(Of frmContext)())
+        Finally
+            addin.AllowUse_SpwZ = False
+        End Try
     End Sub
 
 End Class

@@ -1122,7 +1122,7 @@ Public Class ctrRefWordsS
         End If
 
         Dim wds As SelectedRangeWords = GetSelectedRangeWords(m_oWin, lstRefWord, blnShowWarn, blnShowWaitMsg)
-        SetSelectedRange(wds)
+        If wds IsNot Nothing Then SetSelectedRange(wds)
         Return wds
 
     End Function
