@@ -10,7 +10,7 @@ Public Class SampleWordTests
                                        "ABCは本件製品の品質を保証する。" & vbCr &
                                        "XYZは本件代金をABCに支払う。" & vbCr &
                                        "本件に定めのない事項は協議する。" & vbCr
-    Private Const NAME_EQUAL As String = "語句がこの語と一致する場合"
+    Private Const NAME_START As String = "語句がこの語で始まる場合"
 
     Private Shared ReadOnly XmlPath As String = Path.Combine(clsUtil.GetAppUserPath("SuppWriter"), "ClaimWordsInfo.xml")
 
@@ -60,7 +60,7 @@ Public Class SampleWordTests
                     Dim shownExcept As List(Of String) = Nothing, rowsAfterEmpty As Integer = -1, rowsAdded As Integer = -1
                     Dim offered As List(Of String) = Nothing
 
-                    ' 追加 with an empty entry adds nothing; 追加 本件, condition 一致; 英字略語の抽出 → tick ABC → 追加; OK.
+                    ' 追加 with an empty entry adds nothing; 追加 本件, condition 始まる; 英字略語の抽出 → tick ABC → 追加; OK.
                     Using drv As New Driver(
                         Function(f)
                             If f.Name <> "dlgSearchWordsInfoS" Then Return False
@@ -86,7 +86,12 @@ Public Class SampleWordTests
                             If f.Name <> "dlgSearchWordsInfoS" Then Return False
                             Dim grid = Ctl(Of DataGridView)(f, "dgvExcept")
                             rowsAdded = grid.Rows.Count
-                            grid.Rows(grid.Rows.Count - 1).Cells("COL_EXCEPT_TYPE").Value = NAME_EQUAL
+                            ' One pick in the combo editor, then another row clicked, as a user does.
+                            grid.CurrentCell = grid.Rows(grid.Rows.Count - 1).Cells("COL_EXCEPT_TYPE")
+                            grid.BeginEdit(True)
+                            Dim cbo = DirectCast(grid.EditingControl, ComboBox)
+                            cbo.SelectedIndex = cbo.Items.IndexOf(NAME_START)
+                            grid.CurrentCell = grid.Rows(0).Cells("COL_WORD_EXCEPT")
                             Return Click(f, "cmdSampleE_Word")
                         End Function,
                         Function(f)
@@ -108,7 +113,7 @@ Public Class SampleWordTests
                     Dim ds As New DataSet()
                     ds.ReadXml(XmlPath)
                     Dim row As DataRow = ds.Tables("EXCEPT_WORDS").Select("WORD = '本件'").Single()
-                    Assert.Equal({"1", "0"}, {CStr(row("USE")), CStr(row("EXCEPT_TYPE"))})
+                    Assert.Equal({"1", "1"}, {CStr(row("USE")), CStr(row("EXCEPT_TYPE"))})
                     Assert.Equal({"ABC"}, ds.Tables("ACCEPT_WORDS").Rows.Cast(Of DataRow)().Select(Function(r) CStr(r("WORD"))))
                     Assert.DoesNotContain("本件", Extracted(DOC_TEXT))
 
@@ -136,7 +141,7 @@ Public Class SampleWordTests
                         handler.Invoke(rbn, {Nothing, Nothing})
                         Assert.Empty(drv.Log)
                     End Using
-                    Assert.Equal(NAME_EQUAL, shownType)
+                    Assert.Equal(NAME_START, shownType)
                     Assert.Equal({"ABC"}, shownAccept)
                     Assert.Equal(0, acceptLeft)
                     Assert.Equal(before, File.ReadAllBytes(XmlPath))

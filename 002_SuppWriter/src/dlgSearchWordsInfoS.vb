@@ -138,6 +138,9 @@ Public Class dlgSearchWordsInfoS
         SetGridElementSizeByDpi(dgvExcept)
 
         ' 除外グリッド設定
+        ' Mono makes the form's BindingContext on first use, which rebinds the grids and moves
+        ' their current cell to the first one; made here, the first edit of a condition keeps its cell.
+        Me.BindingContext = New BindingContext()
         COL_EXCEPT_TYPE.Items.Clear()
         ' The blank item lets rows with no condition, such as newly added ones, be shown before
         ' the user picks a condition.
