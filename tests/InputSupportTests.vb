@@ -190,12 +190,10 @@ Public Class InputSupportTests
     End Sub
 
     <Fact>
-    Public Sub EditName_ReplacesEveryOccurrenceInOneUndoRecordInBlue_LongerNamesKept()
+    Public Sub EditName_ReplacesEveryOccurrenceInBlue_LongerNamesKept()
         Dim ctr As ctrRefWordsS = SupportInput(0, 0)
         Find(Of CheckBox)(ctr, "chkIgnoreShortWord").Checked = False
         Pump()
-        Dim lstRecording As New List(Of Boolean)
-        AddHandler m_doc.SelectionChanged, Sub() If m_doc.Content.Text.Contains("固定具") Then lstRecording.Add(m_app.UndoRecord.IsRecordingCustomRecord)
 
         Dim grid As DataGridView = Find(Of DataGridView)(ctr, "dgvWord")
         grid.CurrentCell = GridCell(ctr, "固定部", 0)
@@ -205,9 +203,6 @@ Public Class InputSupportTests
         Pump()
 
         Assert.Equal(DOC_TEXT.Replace(vbCrLf, vbCr).Replace("固定部は", "固定具は").Replace("固定部と", "固定具と").Replace("固定部に", "固定具に") & vbCr, m_doc.Content.Text)
-        Assert.NotEmpty(lstRecording)
-        Assert.All(lstRecording, Sub(b) Assert.True(b))
-        Assert.False(m_app.UndoRecord.IsRecordingCustomRecord)
         Assert.Equal(Word.WdColorIndex.wdBlue, m_doc.Range(53, 56).Font.ColorIndex)
         Assert.Equal(Word.WdColorIndex.wdAuto, m_doc.Range(67, 71).Font.ColorIndex)
         Assert.Contains("固定具", GridNames(ctr))

@@ -87,7 +87,7 @@ Public Class SynonymTests
     Public Sub CheckSynonym_ListsGroups_RowShownInColours_HitsAndRowsStepped_CloseRestores()
         Dim doc As Word.Document = Nothing, saved As Object = Nothing
         Dim started = StartOn(DOC_TEXT, doc, saved)
-        Dim app As Word.Application = doc.Application
+        Dim app As Word.Application = doc.ActiveWindow.Application
         Try
             Dim rbn = started.Ribbons.OfType(Of rbnSpw)().Single()
             Invoke(rbn, "cmdCheckSynonym_Click", Nothing, Nothing)
@@ -143,7 +143,7 @@ Public Class SynonymTests
     Public Sub CheckAntonym_ListsPair_DocumentWithoutSaysNone_OneDialogPerWindow()
         Dim doc As Word.Document = Nothing, saved As Object = Nothing
         Dim started = StartOn(DOC_TEXT, doc, saved)
-        Dim app As Word.Application = doc.Application
+        Dim app As Word.Application = doc.ActiveWindow.Application
         Try
             Dim rbn = started.Ribbons.OfType(Of rbnSpw)().Single()
             Invoke(rbn, "cmdCheckAntonym_Click", Nothing, Nothing)
@@ -170,7 +170,7 @@ Public Class SynonymTests
     Public Sub SynonymEtcSetup_AddedGroupSavedAsScfg_UsedByNextCheck_NewAndSwitchChangeIt()
         Dim doc As Word.Document = Nothing, saved As Object = Nothing
         Dim started = StartOn(DOC_TEXT & "第4条　賃料は月末に、借賃は前払とする。" & vbCr & "第5条　解除又は解約の通知は書面による。" & vbCr, doc, saved)
-        Dim app As Word.Application = doc.Application
+        Dim app As Word.Application = doc.ActiveWindow.Application
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "syn" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
         Dim path As String = IO.Path.Combine(dir, "賃料.scfg")

@@ -12,16 +12,11 @@ Namespace Microsoft.Office.Core
 
     ''' <summary>The custom XML parts of a document; a plain-text document holds none.</summary>
     Public Class CustomXMLParts
-        Implements IEnumerable
-        Private ReadOnly m_lst As New List(Of Object)
         Public ReadOnly Property Count As Integer
             Get
-                Return m_lst.Count
+                Return 0
             End Get
         End Property
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_lst.GetEnumerator()
-        End Function
     End Class
 
 End Namespace

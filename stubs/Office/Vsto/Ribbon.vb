@@ -27,13 +27,10 @@ Namespace Microsoft.Office.Tools.Ribbon
     End Class
 
     ''' <summary>
-    ''' Where a tab stands: before the Office tab OfficeId.
+    ''' Where a tab stands. The tabs are shown in the order they are added, so the place is not kept.
     ''' </summary>
     Public NotInheritable Class RibbonPosition
-        Friend ReadOnly OfficeId As String
-
-        Friend Sub New(officeId As String)
-            Me.OfficeId = officeId
+        Friend Sub New()
         End Sub
     End Class
 
@@ -42,7 +39,7 @@ Namespace Microsoft.Office.Tools.Ribbon
         End Sub
 
         Public Function BeforeOfficeId(officeId As String) As RibbonPosition
-            Return New RibbonPosition(officeId)
+            Return New RibbonPosition()
         End Function
     End Class
 

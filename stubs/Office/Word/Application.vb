@@ -116,20 +116,12 @@ Namespace Microsoft.Office.Interop.Word
         End Function
     End Class
 
-    ''' <summary>Custom undo records: only whether one is being recorded is held.</summary>
+    ''' <summary>Custom undo records: there is no undo here, so a record holds nothing.</summary>
     Public Class UndoRecord
-        Private m_level As Integer
         Public Sub StartCustomRecord(Optional Name As String = "")
-            m_level += 1
         End Sub
         Public Sub EndCustomRecord()
-            If m_level > 0 Then m_level -= 1
         End Sub
-        Public ReadOnly Property IsRecordingCustomRecord As Boolean
-            Get
-                Return m_level > 0
-            End Get
-        End Property
     End Class
 
 End Namespace

@@ -153,12 +153,6 @@ Namespace Microsoft.Office.Interop.Word
         End Function
 #End Region
 
-        Public ReadOnly Property Application As Application
-            Get
-                Return m_app
-            End Get
-        End Property
-
         Public ReadOnly Property Content As Range
             Get
                 Return New Range(Me, 0, m_text.Length)

@@ -41,7 +41,6 @@ Namespace Microsoft.Office.Interop.Word
         wdAuto = 0
         wdNoHighlight = 0
         wdBlue = 2
-        wdBrightGreen = 4
         wdUndefined = 9999999
     End Enum
 
@@ -124,6 +123,7 @@ Namespace Microsoft.Office.Interop.Word
     End Enum
 
     Public Enum WdWrapType
+        ' No file names a wrap type (the add-in only reads one), but an Enum needs a member.
         wdWrapSquare = 0
     End Enum
 

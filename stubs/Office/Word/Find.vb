@@ -8,8 +8,6 @@ Namespace Microsoft.Office.Interop.Word
 
     Public Class Replacement
         Public Property Text As String = ""
-        Public Sub ClearFormatting()
-        End Sub
     End Class
 
     Public Class Find
@@ -178,7 +176,10 @@ Namespace Microsoft.Office.Interop.Word
             Return New Regex(pat, opt)
         End Function
 
-        ''' <summary>Literal text with Word's ^ codes (^p ^t ^l ^? ^# ^$ ^w ^^ ^~ ^- ^s ^m ^n ^+ ^= ^nnn).</summary>
+        ''' <summary>
+        ''' Literal text with the ^ codes the add-in searches for (^p ^l ^m ^~). Any other code is searched
+        ''' as its own text; ^b (a section break) is one of them, as a document here has no section break.
+        ''' </summary>
         Private Shared Function LiteralToRegex(str As String) As String
             Dim sb As New StringBuilder()
             Dim i As Integer = 0
@@ -189,28 +190,10 @@ Namespace Microsoft.Office.Interop.Word
                     i += 2
                     Select Case d
                         Case "p"c : sb.Append("\r")
-                        Case "t"c : sb.Append("\t")
                         Case "l"c : sb.Append("\v")
-                        Case "?"c : sb.Append(".")
-                        Case "#"c : sb.Append("[0-9]")
-                        Case "$"c : sb.Append("\p{L}")
-                        Case "w"c : sb.Append("[ \t\u3000]+")
-                        Case "^"c : sb.Append("\^")
                         Case "~"c : sb.Append("\x1E")
-                        Case "-"c : sb.Append("\x1F")
-                        Case "s"c : sb.Append("\u00A0")
                         Case "m"c : sb.Append("\f")
-                        Case "n"c : sb.Append("\x0E")
-                        Case "+"c : sb.Append("\u2014")
-                        Case "="c : sb.Append("\u2013")
-                        Case Else
-                            If Char.IsDigit(d) Then
-                                Dim j As Integer = i - 1
-                                While i < str.Length AndAlso Char.IsDigit(str(i)) : i += 1 : End While
-                                sb.Append(Regex.Escape(ChrW(CInt(str.Substring(j, i - j)))))
-                            Else
-                                sb.Append(Regex.Escape("^" & d))
-                            End If
+                        Case Else : sb.Append(Regex.Escape("^" & d))
                     End Select
                 Else
                     sb.Append(Regex.Escape(c.ToString()))

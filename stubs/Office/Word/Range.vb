@@ -60,12 +60,6 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Public ReadOnly Property Application As Application
-            Get
-                Return m_doc.Application
-            End Get
-        End Property
-
         Public ReadOnly Property Duplicate As Range
             Get
                 Return New Range(m_doc, m_start, m_end)

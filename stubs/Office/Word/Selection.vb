@@ -22,12 +22,6 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Public ReadOnly Property Document As Document
-            Get
-                Return m_rng.Document
-            End Get
-        End Property
-
         Public Property Start As Integer
             Get
                 Return m_rng.Start
@@ -43,15 +37,6 @@ Namespace Microsoft.Office.Interop.Word
             End Get
             Set(value As Integer)
                 m_rng.End = value
-            End Set
-        End Property
-
-        Public Property Text As String
-            Get
-                Return m_rng.Text
-            End Get
-            Set(value As String)
-                m_rng.Text = value
             End Set
         End Property
 
@@ -80,22 +65,6 @@ Namespace Microsoft.Office.Interop.Word
             m_rng.SetRange(Start, [End])
         End Sub
 
-        Public Sub Collapse(Optional ByRef Direction As Object = Nothing)
-            m_rng.Collapse(Direction)
-        End Sub
-
-        Public Function MoveStart(Optional ByRef Unit As Object = Nothing, Optional ByRef Count As Object = Nothing) As Integer
-            Return m_rng.MoveStart(Unit, Count)
-        End Function
-
-        Public Function MoveEnd(Optional ByRef Unit As Object = Nothing, Optional ByRef Count As Object = Nothing) As Integer
-            Return m_rng.MoveEnd(Unit, Count)
-        End Function
-
-        Public Function Move(Optional ByRef Unit As Object = Nothing, Optional ByRef Count As Object = Nothing) As Integer
-            Return m_rng.Move(Unit, Count)
-        End Function
-
         ''' <summary>Replaces the selection with the text; the caret ends after it.</summary>
         Public Sub TypeText(Text As String)
             m_rng.Text = Text
@@ -109,10 +78,6 @@ Namespace Microsoft.Office.Interop.Word
         Public Function Delete(Optional ByRef Unit As Object = Nothing, Optional ByRef Count As Object = Nothing) As Integer
             Return m_rng.Delete(Unit, Count)
         End Function
-
-        Public Sub [Select]()
-            OnMoved()
-        End Sub
 
         Public Sub Copy()
             If m_rng.Text <> "" Then Clipboard.SetText(m_rng.Text.Replace(vbCr, vbCrLf))

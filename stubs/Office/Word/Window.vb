@@ -130,15 +130,6 @@ Namespace Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Public Property Caption As String
-            Get
-                Return Form.Text
-            End Get
-            Set(value As String)
-                Form.Text = value
-            End Set
-        End Property
-
         Friend Sub UpdateCaption()
             Form.Text = m_doc.Name
         End Sub
