@@ -72,7 +72,7 @@ Namespace Microsoft.Office.Interop.Word
                 Dim found As Boolean = False
                 Dim hits As List(Of Match) = Matches(rx, strDoc, s, e)
                 For i As Integer = hits.Count - 1 To 0 Step -1
-                    doc.Replace(hits(i).Index, hits(i).Index + hits(i).Length, ReplacementFor(hits(i)))
+                    doc.Replace(hits(i).Index, hits(i).Index + hits(i).Length, ReplacementText())
                     found = True
                 Next
                 m_lastHit = Nothing
@@ -88,7 +88,7 @@ Namespace Microsoft.Office.Interop.Word
                 Return False
             End If
             If rep = WdReplace.wdReplaceOne Then
-                Dim se As Integer() = doc.Replace(m.Index, m.Index + m.Length, ReplacementFor(m))
+                Dim se As Integer() = doc.Replace(m.Index, m.Index + m.Length, ReplacementText())
                 m_rng.SetBounds(se(0), se(1))
             Else
                 m_rng.SetBounds(m.Index, m.Index + m.Length)
@@ -122,14 +122,9 @@ Namespace Microsoft.Office.Interop.Word
             Return lst(lst.Count - 1)
         End Function
 
-        Private Function ReplacementFor(m As Match) As String
-            Dim strRep As String = Replacement.Text
-            If MatchWildcards Then
-                strRep = Regex.Replace(strRep, "\\([0-9])", Function(x) m.Groups(CInt(x.Groups(1).Value)).Value)
-            Else
-                strRep = strRep.Replace("^&", m.Value)
-            End If
-            Return strRep.Replace("^p", vbCr).Replace("^t", vbTab).Replace("^l", ChrW(11)).Replace("^^", "^")
+        ''' <summary>The replacement text with the one ^ code the add-in replaces with (^p).</summary>
+        Private Function ReplacementText() As String
+            Return Replacement.Text.Replace("^p", vbCr)
         End Function
 
         ''' <summary>Half-width katakana and its voicing marks (U+FF61 to U+FF9F) in full width, one for one.</summary>
