@@ -71,8 +71,9 @@ Namespace Microsoft.Office.Interop.Word
             If rep = WdReplace.wdReplaceAll Then
                 Dim found As Boolean = False
                 Dim hits As List(Of Match) = Matches(rx, strDoc, s, e)
+                Dim strRep As String = ReplacementText()
                 For i As Integer = hits.Count - 1 To 0 Step -1
-                    doc.Replace(hits(i).Index, hits(i).Index + hits(i).Length, ReplacementText())
+                    doc.Replace(hits(i).Index, hits(i).Index + hits(i).Length, strRep)
                     found = True
                 Next
                 m_lastHit = Nothing
