@@ -218,7 +218,7 @@ Public Class InputSupportTests
 
     ''' <summary>Posts a key's down and up messages to the Word window's text box, as the keyboard does (Mono's message queue).</summary>
     Private Sub PressKey(key As Keys)
-        Dim box As Control = m_doc.ActiveWindow.Form.Controls.Cast(Of Control)().SelectMany(Function(c) c.Controls.Cast(Of Control)().Prepend(c)).OfType(Of RichTextBox)().Single()
+        Dim box As Control = m_doc.ActiveWindow.Form.Controls.OfType(Of RichTextBox)().Single()
         Dim post As MethodInfo = GetType(Form).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethods(BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Static).First(Function(m) m.Name = "PostMessage")
         For Each msg In {&H100, &H101}
             post.Invoke(Nothing, {box.Handle, [Enum].ToObject(post.GetParameters()(1).ParameterType, msg), New IntPtr(key), IntPtr.Zero})
