@@ -246,11 +246,12 @@ Public Class SynonymTests
         ckr.SynonymList.Add(New SynonymEtcCheckWords("U2", False, True, {"文書", "文書作成", "書面作成"}))
         ckr.SynonymList.Add(New SynonymEtcCheckWords("U3", False, True, {"賃料", "借賃"}))
         ckr.SynonymList.Add(New SynonymEtcCheckWords("U4", False, False, {"乙", "丙"}))
-        Dim text As String = "契約書面と合意書と契約書。文書作成と書面作成。賃料。乙と丙。金百五十万円（1500000円）。"
+        Dim text As String = "契約書面と合意書と契約書。文書作成と書面作成。賃料。乙と丙。金百五十万円（1500000円）。番号三〇〇〇〇〇〇〇〇〇。"
 
         Dim found = ckr.CheckSynonymWords(text)
         ' U1 lies within U0's words and is dropped; 文書 only inside 文書作成 does not count; U3 has one word
-        ' here, U4 is not in use; the kanji and Arabic forms of one number pair up.
+        ' here, U4 is not in use; the kanji and Arabic forms of one number pair up; a kanji number too long to convert
+        ' is skipped.
         Assert.Equal({"契約書面，契約書，合意書", "文書作成，書面作成", "１５０００００，百五十万"}, found.Select(Function(l) String.Join("，", l)))
         ckr.AntonymList.Clear()
         Assert.Empty(ckr.CheckAntonymWords(text))

@@ -501,7 +501,6 @@ Public Class SynonymEtcChecker
                         dicData.Add(strNum, lstC)
                     End If
                     lstC.Add(strSyn)
-                    lstNumbers.Add(strSyn)
                 End If
             End If
         Next
@@ -617,7 +616,12 @@ Public Class SynonymEtcChecker
                     Exit For
                 End If
 
-                intCOdr = intCOdr + (intSOdr * Integer.Parse(strDigit))
+                Dim intDigitValue As Integer
+                If Not Integer.TryParse(strDigit, intDigitValue) Then
+                    blnSkip = True
+                    Exit For
+                End If
+                intCOdr = intCOdr + (intSOdr * intDigitValue)
             Next
 
             If blnSkip Then
