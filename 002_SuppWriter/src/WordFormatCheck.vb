@@ -88,6 +88,7 @@ Public Class WordFormatCheck
             End While
             .ClearFormatting()
         End With
+        oView.ShowHiddenText = blnShowHiddenText
 
         If lstRange.Count > 0 Then
             blnRet = True
@@ -205,7 +206,7 @@ Public Class WordFormatCheck
 
         If oContentControls IsNot Nothing AndAlso oContentControls.Count > 0 Then
             Dim lstRange As List(Of Range) = New List(Of Range)
-            lstRange.AddRange(From objChk As Microsoft.Office.Tools.Word.ContentControl In oContentControls Select objChk.Range)
+            lstRange.AddRange(From objChk As Microsoft.Office.Interop.Word.ContentControl In oContentControls Select objChk.Range)
             AddWarn(dtc, dicWarnRangeList, lstRange, "", "", WORD_FORMAT_CHECK_ITEM_NAME, WARN_MSG_CONTENT_CONTROL)      '警告追加
         End If
 

@@ -212,7 +212,11 @@ Namespace Microsoft.Office.Interop.Word
     End Class
 
     Public Class ContentControls
-        Inherits WordCollection(Of Object)
+        Inherits WordCollection(Of ContentControl)
+    End Class
+
+    Public Class ContentControl
+        Public Property Range As Range
     End Class
 
     Public Class Frames
