@@ -77,10 +77,10 @@ Partial Public Class clsDocText
 
         '明細書の場合、明細書全体の項目を処理する。
         If Regex.IsMatch(String.Concat("", strText), "(^|\n)\s*明細書\s*?(\n|$)") Then
-            ' A bracketed claim number, or a number of four or more digits closed by a half-width
-            ' bracket, becomes a 【】 heading followed by a line break, so later patterns see it at
+            ' A bracketed claim number, or a bracketed number of four or more digits, with half-width
+            ' or full-width brackets, becomes a 【】 heading followed by a line break, so later patterns see it at
             ' a line start.
-            strText = Regex.Replace(String.Concat("", strText), "[\[［](?<NUM>(請求項\d+|\d{4,}))\]", "【${NUM}】" & vbCrLf)
+            strText = Regex.Replace(String.Concat("", strText), "[\[［](?<NUM>(請求項\d+|\d{4,}))[\]］]", "【${NUM}】" & vbCrLf)
             lstPatternText = New List(Of String)
             lstPatternText.Add("明細書")
             lstPatternText.Add("請求の範囲")
