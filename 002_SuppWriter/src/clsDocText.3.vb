@@ -41,7 +41,9 @@ Partial Public Class clsDocText
                         strGPL = strValue
                     End If
                 End If
+                objRegSub.Close()
             Next
+            objReg.Close()
             If strGS <> "" Then
                 strValue = strGS
             Else
@@ -397,6 +399,9 @@ Partial Public Class clsDocText
                     ElseIf dcNum < 0 Then
                         subsup = "<sub>"
                         supsup = "</sub>"
+                    Else
+                        subsup = ""
+                        supsup = ""
                     End If
                     strHtml = Replace(strHtml, "" & mtchHtml.Value, subsup & "" & mtchHtml.Groups(2).Value & supsup)
                 End If
@@ -424,8 +429,8 @@ Partial Public Class clsDocText
                 System.Windows.Forms.Application.DoEvents()
             Loop
 
+            objDoc = wb.Document()
             If m_blnReqImages Then
-                objDoc = wb.Document()
                 GetImageList(objDoc)
             End If
 
