@@ -343,12 +343,14 @@ Partial Public Class clsDocText
         Dim intSize As Integer = Math.Max(4015, 2677)
         Dim dicGotFile As New Dictionary(Of String, List(Of TempFile))
         Dim dicGotImage As New Dictionary(Of String, String)
+        Dim dicGotPi As New Dictionary(Of String, PSDocImage)
         Dim strDoc As String = doc.Body.InnerText
         ' Rewrites 【第1図】 as 【図1】 so the single heading pattern below covers both forms.
         strDoc = Regex.Replace("" & strDoc, "【第([^図】]+)図】", "【図$1】")
         Dim strReplace As String = DOC_IMAGE_START & "IMG src=""##SOURCE##"" border=""0""" & DOC_IMAGE_END
         For Each cel As HtmlElement In doc.GetElementsByTagName("A")
             Dim strFileOrg As String = cel.GetAttribute("href")
+            If strFileOrg = "" Then Continue For
             Dim uri As New Uri(strFileOrg)
             Dim strFile As String = uri.LocalPath
             ' Only anchors that link to .tif or .tiff files are handled. All other anchors are
@@ -373,6 +375,7 @@ Partial Public Class clsDocText
                                 Dim tempFileNo As String = ""
                                 If dicGotImage.ContainsKey(strInner) Then
                                     tempFileNo = dicGotImage(strInner)
+                                    pi = dicGotPi(strInner)
                                 Else
                                     ' The number at the end of the anchor text picks the page,
                                     ' counting from 1. For example, "図 3" takes lstFile(2).
@@ -406,13 +409,14 @@ Partial Public Class clsDocText
                                                 Dim tf As TempFile = lstFile(int2 - 1)
                                                 pi = New PSDocImage(contType, tempFileNo & ".png", tf, strImageNo)
                                                 dicGotImage.Add(strInner, tempFileNo)
+                                                dicGotPi.Add(strInner, pi)
                                                 intID += 1
                                             End If
                                         End If
                                     End If
                                 End If
                                 If tempFileNo <> "" AndAlso Not pi.TempFile Is Nothing Then
-                                    m_lstDocImg.Add(pi)
+                                    If Not m_lstDocImg.Contains(pi) Then m_lstDocImg.Add(pi)
                                     cel.OuterHtml = Replace(strReplace, "##SOURCE##", pi.LocalFileName)
                                     blnOK = True
                                 End If
