@@ -38,6 +38,7 @@ Partial Public Class clsDocText
                 Dim objPane As Object = Nothing
                 Dim objPaneView As Object = Nothing
                 Dim objSelectionTemp2 As Object = Nothing
+                Dim blnDocTempOpen As Boolean = False
 
                 Try
                     objWord = clsPatStory_Common_BL.GetWordObject(blnIsErr)
@@ -122,6 +123,7 @@ Partial Public Class clsDocText
                             Application.DoEvents()
 
                             objDocTemp = objDocs.Add
+                            blnDocTempOpen = True
                             objWindow = objDocTemp.ActiveWindow
                             ' The copy is saved under a fixed name. ExtractToDirectory throws if
                             ' any extracted file already exists, so m_strWorkPath must not already
@@ -139,6 +141,7 @@ Partial Public Class clsDocText
 
                             ' Close(0) discards changes. The file was already saved just above.
                             objDocTemp.Close(0)
+                            blnDocTempOpen = False
 
                             objSelectionTemp.Select()
 
@@ -236,7 +239,8 @@ Partial Public Class clsDocText
 
                             ' The OLE shapes are deleted only after their images are written, so
                             ' the HTML keeps the marker text in their place.
-                            For Each objIShape In objIShapes
+                            For intIdx As Integer = objIShapes.Count To 1 Step -1
+                                objIShape = objIShapes.Item(intIdx)
                                 If objIShape.Type = 1 Then
                                     objIShape.Delete()
                                 End If
@@ -286,7 +290,20 @@ Partial Public Class clsDocText
                         clsUtil.MRComObject(objDsk)
                         clsUtil.MRComObject(objSelectionTemp2)
                         clsUtil.MRComObject(objWindow)
+                        If blnDocTempOpen Then
+                            Try
+                                objDocTemp.Close(0)
+
+                            Catch ex As Exception
+                                blnIsErr = True
+                                clsLog.WriteLog("clsDocText.ConvDocToHTML(2)", clsLog.ERR_LEVEL.ERR,
+                                       ex.ToString & vbCrLf &
+                                       "No:" & strNo)
+
+                            End Try
+                        End If
                         clsUtil.MRComObject(objDocTemp)
+                        clsUtil.MRComObject(objSelectionTemp)
                         clsUtil.MRComObject(objIRange)
                         clsUtil.MRComObject(objIShape)
                         clsUtil.MRComObject(objIShapes)
