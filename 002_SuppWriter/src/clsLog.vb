@@ -116,7 +116,7 @@ Public Class clsLog
       'ファイル名を確認
       If Regex.IsMatch("" & strNoExt, "^" & batChar & "\d{8}$") Then
         ' A file dated exactly thirty days back is kept; only older ones are deleted.
-        If strNoExt < strDelDate Then
+        If strNoExt < (GetBatChar() & strDelDate) Then
           Try
             ' A failed delete is ignored so that logging still goes ahead.
             clsUtil.DeleteFile(f, True)
