@@ -48,7 +48,7 @@ Partial Public Class clsPatStory2_BL
 
                     ' 全ての主題を集める
                     Dim lstAllThema As List(Of String) = (From n As ClaimDependInfo In m_lstClaimDependInfo
-                                                         Where n.ClaimNo = intClaimNo
+                                                         Where n.ClaimNo <> intClaimNo
                                                          Select n.Category).ToList
 
                     ' 主題の細分化を列挙する
@@ -304,7 +304,7 @@ Partial Public Class clsPatStory2_BL
                     If info2 IsNot Nothing Then
                         For Each Word As AboveWord In lstAboveWord
                             ' 上位項に記載されているか？
-                            If info2.AboveWordList.Exists(Function(n As AboveWord) n Is Word) Then
+                            If info2.AboveWordList.Exists(Function(n As AboveWord) n.TargetClaimNo = Word.TargetClaimNo AndAlso n.TargetWordWithAbove = Word.TargetWordWithAbove) Then
                                 ' 上位項に記載されている場合、検証の必要なし
                                 Continue For
                             Else
