@@ -576,7 +576,7 @@ Partial Public Class clsPatStory2_BL
         ''' </summary>
         Public Overloads Shared Function GetSubstituteCategory(strText As String, objCWInfo As clsPatStory_Common_BL.ClaimWordsInfo, Optional blnTerminateByPeriod As Boolean = False) As String
             '単純に前後の文脈から(accept)...にて名詞化を試みる
-            Dim strPtn As String = "(?<CATEGORY>(" & objCWInfo.AcceptPtn & "|[\p{IsKatakana}\p{IsCJKUnifiedIdeographs}]+)+[\S\s]*?)"
+            Dim strPtn As String = "(?<CATEGORY>(" & If(objCWInfo.AcceptPtn <> "", objCWInfo.AcceptPtn & "|", "") & "[\p{IsKatakana}\p{IsCJKUnifiedIdeographs}]+)+[\S\s]*?)"
             If blnTerminateByPeriod Then
                 strPtn = strPtn & "[。｡]"
             Else
