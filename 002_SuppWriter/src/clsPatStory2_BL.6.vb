@@ -28,7 +28,7 @@ Partial Public Class clsPatStory2_BL
 
                 ' Cuts everything after the first ordinal, so "前記第二部材" becomes "前記第二" and words
                 ' without 第 stay whole; duplicates are kept once.
-                strWord = Regex.Replace("" & strWord, "(第[一二三四五六七八九十\d]).*$", "$1")
+                strWord = Regex.Replace("" & strWord, "(第[一二三四五六七八九十\d]+).*$", "$1")
                 If lstExceptAbove.Contains(strWord) = False Then
                     lstExceptAbove.Add(strWord)
                 End If
@@ -136,6 +136,7 @@ Partial Public Class clsPatStory2_BL
             strTgtText = Regex.Replace("" & strTgtText, "([。｡])[\s\S]*?【化\d[\S\s]*$", "$1")
 
             Dim lstCategory As New List(Of String)
+            Dim intKanaCount As Integer = 0
 
             ' RightToLeft makes the first match the sentence nearest the end of the text.
             Dim CategoryMactches As MatchCollection = Regex.Matches("" & strTgtText, "(?<BEFORE>(特徴とする|からなる|具備する|示される|設けた|設ける|備えた|備える|である|有する|含む)[、､，,]?|[、､，,])\s*(?<CATEGORY>[^。｡]+?)[。｡]", RegexOptions.RightToLeft)
@@ -154,9 +155,10 @@ Partial Public Class clsPatStory2_BL
                 End If
 
                 ' Candidates ending in katakana or kanji are placed ahead of the others; among
-                ' them, the one found later in the scan ends up first.
+                ' them, the one found earlier in the scan stays first.
                 If Regex.IsMatch("" & strCat, "[\p{IsKatakana}\p{IsCJKUnifiedIdeographs}]+$") Then
-                    lstCategory.Insert(0, strCat)
+                    lstCategory.Insert(intKanaCount, strCat)
+                    intKanaCount += 1
                 Else
                     lstCategory.Add(strCat)
                 End If
