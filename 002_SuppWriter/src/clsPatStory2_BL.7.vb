@@ -218,11 +218,11 @@ Partial Public Class clsPatStory2_BL
         Public Function Update(ByVal lstNew As List(Of NG_WORD_PARA)) As Boolean
             Dim blnChanged As Boolean = False
 
-            ' When the counts match, membership is checked with the structure's field-by-field
-            ' equality. The same entries in a different order do not count as a change and are not
+            ' When the counts match, the occurrences of each entry are compared with the structure's
+            ' field-by-field equality. The same entries in a different order do not count as a change and are not
             ' saved.
             If lstNew.Count = m_lstNgWords.Count Then
-                blnChanged = lstNew.Exists(Function(x) Not m_lstNgWords.Contains(x))
+                blnChanged = lstNew.Exists(Function(x) lstNew.FindAll(Function(y) y.Equals(x)).Count <> m_lstNgWords.FindAll(Function(y) y.Equals(x)).Count)
             Else
                 blnChanged = True
             End If
