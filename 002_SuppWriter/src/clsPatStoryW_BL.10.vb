@@ -214,7 +214,7 @@ Partial Public Class clsPatStoryW_BL
                 strNameOnly = Regex.Replace(strNameOnly, Regex.Escape(intNumPart) & "$", "")
             End If
 
-            Dim strRet As String = ""
+            Dim strRet As String = strNameOnly & intNumPart
             ' The bitmap only supplies a Graphics for MeasureString, and its size does not limit
             ' the measured width.
             Using bmp As New Bitmap(intMaxWidth * 2, 100)
