@@ -360,7 +360,7 @@ Partial Public Class clsPatStoryW_BL
                 strID = "SUMMARY"
             End If
 
-            Dim strDefault As String = Web.HttpUtility.HtmlDecode(objDoc.GetDefaultDocBody(strDocID))
+            Dim strDefault As String = Web.HttpUtility.HtmlDecode(objDoc.GetDefaultDocBody(strID))
 
 
             ' Existing line breaks are removed first, so only <p> and <br> tags produce line
@@ -553,8 +553,6 @@ Partial Public Class clsPatStoryW_BL
                             oSpaceRngDef = oCrlRng
                         End If
                     End If
-
-                    blnIsFirst = False
 
                     If blnIsFirst = True Then
                         oSpaceRngDef.Collapse(Word.WdCollapseDirection.wdCollapseStart)
