@@ -70,7 +70,7 @@ Partial Public Class clsPatStoryW_BL
                         ' text after the spec cannot be taken as a paragraph number.
                         If rngFnd.Start < rngFromStart.End Then
                             lstRange.Add(New KeyValuePair(Of String, Word.Range)(sNo, rngFnd))
-                            rngFromStart.MoveStart(Word.WdUnits.wdCharacter, sNo.Length)
+                            rngFromStart.Start = rngFnd.End
                         End If
                     End If
                 Next
@@ -321,9 +321,11 @@ Partial Public Class clsPatStoryW_BL
                     fnd.MatchWildcards = False
                     fnd.Forward = True
                     fnd.Text = strTitle
+                    fnd.Wrap = Word.WdFindWrap.wdFindStop
 
                     Dim rngFnd As Word.Range = Nothing
                     Do
+                        rngFnd = Nothing
                         ' If the target range is exactly the title, it is used as is without
                         ' searching.
                         If rngTarget.Text = strTitle Then
