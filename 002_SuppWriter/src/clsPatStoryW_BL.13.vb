@@ -115,6 +115,7 @@ Partial Public Class clsPatStoryW_BL
                     rngTmp.Select()
                     Dim findObject As Word.Find = win.Selection.Find
                     findObject.MatchWildcards = False
+                    findObject.Wrap = Word.WdFindWrap.wdFindStop
                     findObject.Forward = True
                     findObject.Text = m_strItemName
                     m_rngName = Nothing
@@ -123,7 +124,7 @@ Partial Public Class clsPatStoryW_BL
                     If m_rngItem.Text = m_strItemName Then
                         m_rngName = m_rngItem.Duplicate
                     Else
-                        If findObject.Execute Then
+                        If findObject.Execute AndAlso win.Selection.Range.End <= m_rngItem.End Then
                             m_rngName = win.Selection.Range
                         End If
                     End If
