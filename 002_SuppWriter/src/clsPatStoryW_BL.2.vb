@@ -310,7 +310,9 @@ Partial Public Class clsPatStoryW_BL
                 End If
 
 CONTINUE_FOR:
+                rk2.Close()
             Next
+            rk.Close()
 
             '漢字あり優先
             If strKanjiPath <> "" Then
@@ -349,10 +351,12 @@ CONTINUE_FOR:
         ' The 32-bit view is tried first, and the 64-bit view only when the key is absent there.
         ' The result is Nothing if neither view has it.
         Dim rk32 As RegistryKey = rkb32.OpenSubKey(strKeyName)
+        rkb32.Close()
 
         If rk32 Is Nothing Then
-            Dim rkb64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
-            Return rkb64.OpenSubKey(strKeyName)
+            Using rkb64 As RegistryKey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Registry64)
+                Return rkb64.OpenSubKey(strKeyName)
+            End Using
         Else
             Return rk32
         End If
