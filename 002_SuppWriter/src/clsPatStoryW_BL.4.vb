@@ -220,10 +220,10 @@ Partial Public Class clsPatStoryW_BL
             .Text = strWord
 
             Do While .Execute()
-                ' Find can continue past the range it started on, so a match starting after intE
-                ' ends the loop; the range returned is the last match, or Nothing when there is
+                ' Find can continue past the range it started on, so a match starting at or after
+                ' intE ends the loop; the range returned is the last match, or Nothing when there is
                 ' none.
-                If rngDoc.Start > intE Then Exit Do
+                If rngDoc.Start >= intE Then Exit Do
                 rngRes = rngDoc.Duplicate
             Loop
         End With
