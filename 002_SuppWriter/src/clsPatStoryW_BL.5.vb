@@ -299,8 +299,8 @@ Partial Public Class clsPatStoryW_BL
 
         '当該段落単独で「1行目の字下げ」を持っているケースもあり
         Dim rngParaTgt As Microsoft.Office.Interop.Word.Range
-        ' Paragraphs are taken from the whole document. rngTarget only supplies the document.
-        For Each objParaW As Microsoft.Office.Interop.Word.Paragraph In oDoc.Content.Paragraphs
+        ' Paragraphs are taken from rngTarget.
+        For Each objParaW As Microsoft.Office.Interop.Word.Paragraph In rngTarget.Paragraphs
             rngParaTgt = objParaW.Range.Duplicate()
             If clsUtil.TrimMultiLine(rngParaTgt.Text) = "" Then
             ElseIf lstAnchor.Exists(Function(r As Microsoft.Office.Interop.Word.Range)
