@@ -66,6 +66,7 @@ Partial Public Class clsPatStoryW_BL
                 Dim strPara As String
                 Dim m As Match
                 Dim strMch As String
+                Dim lstDelParaRng As New List(Of Range)
 
                 For Each oPara In rngDescription.Paragraphs
                     rngPara = oPara.Range
@@ -79,7 +80,7 @@ Partial Public Class clsPatStoryW_BL
                         ' Otherwise only the first occurrence of the number after the paragraph
                         ' start is removed.
                         If clsUtil.TrimMultiLine(Replace(strPara, strMch, "")) = "" Then
-                            rngPara.Delete()
+                            lstDelParaRng.Add(rngPara)
                             Continue For
                         End If
 
@@ -98,6 +99,10 @@ Partial Public Class clsPatStoryW_BL
                         End With
 
                     End If
+                Next
+
+                For Each rngDel As Range In lstDelParaRng
+                    rngDel.Delete()
                 Next
 
             Finally
@@ -415,7 +420,7 @@ Partial Public Class clsPatStoryW_BL
                         End If
                         Dim intEnd As Integer = rngSearch.End
                         Do
-                            If strKeyWord.Length > 1 Then
+                            If strKeyWord.Length > 1 AndAlso Not (blnMatchByte AndAlso strKeyWordOrg = HALF_KANA_PTN) Then
                                 ' Each search starts half the keyword length, rounded up, before
                                 ' the end of the last match. This lets overlapping matches be
                                 ' found, and the first search may begin before the target range.
@@ -452,8 +457,8 @@ Partial Public Class clsPatStoryW_BL
                                 If blnFound Then
                                     Dim rngFound As Range = oWin.Selection.Range
                                     ' The search runs to the end of the document, so a match
-                                    ' starting past intEnd ends the loop for this keyword.
-                                    If rngFound.Start > intEnd Then
+                                    ' starting at or past intEnd ends the loop for this keyword.
+                                    If rngFound.Start >= intEnd Then
                                         blnFound = False
                                     Else
                                         rngSearch.Start = rngFound.End
