@@ -157,7 +157,7 @@ Partial Public Class clsPatStoryW_BL
             Dim rngSupB As Word.Range = oWin.Selection.Range
             ' The search runs on the selection to the document end, not only within rngTgt, so
             ' matches past the range end stop the loop.
-            If rngSupB.Start > intRngEnd Then
+            If rngSupB.Start >= intRngEnd Then
                 Exit Do
             End If
             lstSupb.Add(rngSupB)
