@@ -76,6 +76,7 @@ Partial Public Class clsPatStoryW_BL
 
                 Dim FileWorkCopy As String = IO.Path.Combine(xTempFolder.CurrentPath, "WorkForExHtml.docx")
                 Dim doc As Microsoft.Office.Interop.Word.Document = GetWorkDocForHtml(xApp, FileWorkCopy)
+                Try
                 Dim win As Microsoft.Office.Interop.Word.Window = doc.ActiveWindow
                 win.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
 
@@ -338,6 +339,7 @@ Partial Public Class clsPatStoryW_BL
                         win = doc.ActiveWindow
                         win.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
                         doc.Close(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                        doc = Nothing
                         oWin.View.Type = Microsoft.Office.Interop.Word.WdViewType.wdPrintView
                     End Using
 
@@ -472,6 +474,11 @@ Partial Public Class clsPatStoryW_BL
                     End Using
 
                 End Using
+                Finally
+                    If doc IsNot Nothing Then
+                        doc.Close(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                    End If
+                End Try
 
                 ' An empty image folder is removed. A failed delete is ignored.
                 If System.IO.Directory.EnumerateFileSystemEntries(strImgDir).Count() = 0 Then
