@@ -501,6 +501,7 @@ Partial Public Class clsPatStory_Common_BL
                 ' Side columns stack each tip directly below the lowest one so far.
                 intTop = intBottom
             Next
+            fntTip.Dispose()
 
             Dim intIncHeight As Integer
             Select Case reg
@@ -523,8 +524,8 @@ Partial Public Class clsPatStory_Common_BL
                     Else
                         Me.m_intRightMargin = intIncHeight
                     End If
-                    If intBottom > intHeightMax Then
-                        Me.m_intBottomMargin = intBottom - intHeightMax
+                    If intBottom - intImageTop > intHeightMax Then
+                        Me.m_intBottomMargin = intBottom - intImageTop - intHeightMax
                     End If
             End Select
 
