@@ -19,9 +19,9 @@ Partial Public Class clsPatStory_Common_BL
         End If
 
         Dim ver As Version = GetWordVersion()
-        ' Major version at or above DEFAULT_FONT_SIZE gives Docx, 9 up to that gives Doc, and
+        ' Major version 12 (Word 2007) or above gives Docx, 9 up to that gives Doc, and
         ' anything lower, including the 0.0 failure value, gives None.
-        If (ver >= New Version(DEFAULT_FONT_SIZE, 0)) Then
+        If (ver >= New Version(12, 0)) Then
             Return AVAILABLE_WORD_FILE_EXT.Docx
         ElseIf (ver >= New Version(9, 0)) Then
             Return AVAILABLE_WORD_FILE_EXT.Doc
