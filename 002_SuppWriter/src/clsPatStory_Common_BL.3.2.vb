@@ -290,8 +290,8 @@ Partial Public Class clsPatStory_Common_BL
         ''' <param name="strSign">符号</param>
         ''' <returns>等しい場合、True。</returns>
         Public Function EqualSign(ByVal strSign As String) As Boolean
-            ' The argument is widened but not trimmed, unlike the stored sign.
-            Return ConvWideChar(strSign) = m_strSign
+            ' The argument is trimmed and widened, like the stored sign.
+            Return ConvWideChar(Trim(strSign)) = m_strSign
         End Function
 
     End Class
