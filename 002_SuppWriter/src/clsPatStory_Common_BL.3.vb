@@ -290,10 +290,10 @@ Partial Public Class clsPatStory_Common_BL
         '必要な場合挿入
         '---------------------------------------
         If blnNeedInsert OrElse mnuHelpTop.Tag <> "" Then
-            ' Insert at index 1 places Web help after the first existing item, so mnu must already
-            ' hold at least one item or the insert throws. When no edition matched, the top item
+            ' Web help is inserted at intInsertIdx, which must not exceed the number of items
+            ' already in mnu or the insert throws. When no edition matched, the top item
             ' is added only if its Tag is non-empty after SetHelpMenuPara.
-            mnu.DropDownItems.Insert(1, mnuHelpTop)
+            mnu.DropDownItems.Insert(intInsertIdx, mnuHelpTop)
         End If
     End Sub
 
