@@ -17,6 +17,7 @@ Partial Public Class clsPatStory_Common_BL
     Public Shared Function ConvRtfToTempImage(ByVal strRtf As String) As clsUtil.TempFile
 
         Dim strTargetText As String = ""
+        Dim bmpBase As Image = Nothing
 
         Try
 
@@ -94,7 +95,7 @@ Partial Public Class clsPatStory_Common_BL
             End Using
 
             'Bitmapに変更 
-            Dim bmpBase As Image = Image.FromFile(strTargetText)
+            bmpBase = Image.FromFile(strTargetText)
             ' 0.0666… is 1/15. \picwgoal and \pichgoal are in twips, and 1440 twips per inch at 96
             ' dpi gives 15 twips per pixel, so a picwgoal of 3000 becomes 200 pixels.
             Dim bmpTo As New Bitmap(bmpBase,
@@ -147,6 +148,16 @@ Partial Public Class clsPatStory_Common_BL
             ' Any failure, such as a missing size, bad hex or an unreadable image, gives Nothing,
             ' the same as having no picture.
             Return Nothing
+
+        Finally
+
+            If bmpBase IsNot Nothing Then bmpBase.Dispose()
+            If strTargetText <> "" Then
+                Try
+                    File.Delete(strTargetText)
+                Catch
+                End Try
+            End If
 
         End Try
 
@@ -265,7 +276,7 @@ Partial Public Class clsPatStory_Common_BL
 
                     '左部削除
                     For i = 0 To bmpBack.Width - 1
-                        For j As Integer = intHedderRow To intFooterRow - 1
+                        For j As Integer = intHedderRow To intFooterRow
                             intLocation = (j * lngStride) + (i * 3)
 
                             If ExistColorData(bytImage(intLocation), bytImage(intLocation + 1), bytImage(intLocation + 2), 0.95) Then
@@ -282,7 +293,7 @@ Partial Public Class clsPatStory_Common_BL
 
                         '右部削除
                         For i = bmpBack.Width - 1 To 0 Step -1
-                            For j As Integer = intHedderRow To intFooterRow - 1
+                            For j As Integer = intHedderRow To intFooterRow
                                 intLocation = (j * lngStride) + (i * 3)
 
                                 If ExistColorData(bytImage(intLocation), bytImage(intLocation + 1), bytImage(intLocation + 2), 0.95) Then
@@ -636,6 +647,7 @@ Partial Public Class clsPatStory_Common_BL
 
         ' PNG keeps the one-bit indexed format.
         bmpSave.Save(msImage1bpp, System.Drawing.Imaging.ImageFormat.Png)
+        bmpSave.Dispose()
 
         Return msImage1bpp
     End Function
@@ -649,7 +661,9 @@ Partial Public Class clsPatStory_Common_BL
     Public Shared Function ConvImageTo1bbpIndexedByEDD(ByVal bmp As Bitmap) As MemoryStream
         ' The input first goes through the gray JPEG, so R = G = B and GetBrightness equals the
         ' gray level divided by 255.
-        Using bmpBlackWhite As New Bitmap(ConvImageToGrayScale(bmp, IMAGE_DEFAULT_LEVEL_GRAYSCALE, 96, 96))
+        Dim msGray As MemoryStream = ConvImageToGrayScale(bmp, IMAGE_DEFAULT_LEVEL_GRAYSCALE, 96, 96)
+        msGray.Position = 0
+        Using bmpBlackWhite As New Bitmap(msGray)
             Dim msImage1bpp As New MemoryStream
 
             'HiLoColorBitmapの幅と高さを取得
@@ -750,6 +764,7 @@ Partial Public Class clsPatStory_Common_BL
             bmpTo.UnlockBits(data)
 
             bmpTo.Save(msImage1bpp, System.Drawing.Imaging.ImageFormat.Png)
+            bmpTo.Dispose()
 
             Return msImage1bpp
         End Using
