@@ -93,6 +93,7 @@ Partial Public Class clsPatStory_Common_BL
                        ByVal strFileID As String, ByVal strFile As String)
 
             Dim tmpFile As New clsUtil.TempFile("", False)
+            Try
             ' The Using block releases the source bitmap, which GDI+ keeps locked while it is
             ' open; the copy is saved to a temporary file instead.
             Using imageSrc As New Bitmap(strFile)
@@ -115,6 +116,10 @@ Partial Public Class clsPatStory_Common_BL
                     img.Save(tmpFile.FileName, format)
                 End Using
             End Using
+            Catch
+                tmpFile.Dispose()
+                Throw
+            End Try
 
             m_strFileID = strFileID
             SetInit(imgType, strImageNo, tmpFile, False)
