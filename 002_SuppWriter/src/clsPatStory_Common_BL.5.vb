@@ -595,7 +595,7 @@ Partial Public Class clsPatStory_Common_BL
                                 ' is taken as a wrapped paragraph start.
                                 If Regex.IsMatch("" & strTmp, "^\s") AndAlso Not Regex.IsMatch("" & strNextTmp, "^\s") Then
 
-                                    If intLenEnt >= intWidth.aee - 5 OrElse Regex.IsMatch("" & intLenEnt, "[。｡]\s*$") Then
+                                    If intLenEnt >= intWidth.aee - 5 OrElse Regex.IsMatch("" & strNextTmp, "[。｡]\s*$") Then
                                         blnIsNewLine = False
                                         Exit Select
                                     End If
