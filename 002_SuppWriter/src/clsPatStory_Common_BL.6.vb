@@ -653,6 +653,7 @@ Partial Public Class clsPatStory_Common_BL
         Dim fontsCollection As New Drawing.Text.InstalledFontCollection()
         Dim lstFonts As List(Of String) = _
             (From ffFam As FontFamily In fontsCollection.Families Select ffFam.Name).ToList
+        fontsCollection.Dispose()
 
         cbo.DataSource = lstFonts
         ' If the default font is not installed, the list's own first item stays selected.
