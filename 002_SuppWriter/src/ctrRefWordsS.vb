@@ -2577,6 +2577,9 @@ Public Class ctrRefWordsS
 
         Catch ex As Exception
             WriteLog("ctrRefWordsS.ShowCDList", ERR_LEVEL.ERR, ex.ToString)
+            m_blnEnterEditing = False
+            timWait.Interval = 100
+            timWait.Start()
         End Try
 
     End Sub
