@@ -203,7 +203,7 @@ Public Class dlgBatchCheckResultW
             Do While oFind.Execute
                 ' A forward Find can run past the end of the target range, so a hit starting
                 ' beyond the original end stops the search for this keyword.
-                If oRng.Start > lngEndMax Then
+                If oRng.Start >= lngEndMax Then
                     Exit Do
                 End If
                 ' Each hit is stored as a duplicate because the next Execute moves oRng itself to
@@ -219,6 +219,7 @@ Public Class dlgBatchCheckResultW
     End Sub
 
     Private Sub mdc_FormClosing(sender As Object, ByVal e As EventArgs)
+        RemoveHandler m_doc.BeforeClose, AddressOf doc_BeforeClose
         HideAllFieldCodes()
 
         'ハイライト解除
@@ -230,7 +231,7 @@ Public Class dlgBatchCheckResultW
     ''' <summary>
     ''' Errors are ignored because the document is already closing.
     ''' </summary>
-    Private Sub doc_BeforeClose()
+    Private Sub doc_BeforeClose(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
         Try
             HideAllFieldCodes()
         Catch ex As Exception
@@ -437,8 +438,7 @@ Public Class dlgBatchCheckResultW
             ' For a printer Graphics, Display units are hundredths of an inch, the same unit as
             ' MarginBounds, so the coordinates below can be mixed with the margins directly.
             e.Graphics.PageUnit = GraphicsUnit.Display
-            Dim fnt As New Font("ＭＳ Ｐゴシック", 10.0!)
-            Dim fntBold As New Font(fnt, FontStyle.Bold)
+            Using fnt As New Font("ＭＳ Ｐゴシック", 10.0!), fntBold As New Font(fnt, FontStyle.Bold)
             Dim intCellHeight As Integer = CInt(fnt.GetHeight(e.Graphics))
             Dim intWidthNo As Integer = 110
             Dim intWidthId As Integer = 180
@@ -587,6 +587,7 @@ Public Class dlgBatchCheckResultW
                        (e.PageSettings.PrinterSettings.PrintRange = System.Drawing.Printing.PrintRange.SomePages AndAlso _
                        m_intWarnPrintPageCnt >= e.PageSettings.PrinterSettings.ToPage) _
                          )
+            End Using
         Catch ex As Exception
             clsPatStory_Msg.ShowErr(Me, "dlgBatchCheckResultW.pdcWarn_PrintPage", ex)
         End Try
