@@ -542,9 +542,9 @@ Partial Public Class dlgCheckDocWordsS
                     .Wrap = Word.WdFindWrap.wdFindStop
                     Do While .Execute()
                         rngFound = Win.Selection.Range
-                        ' Find runs to the end of the document. A hit starting past rngFind's end
-                        ' stops the loop, but one starting exactly at the end is still taken.
-                        If rngFound.Start > intRngEnd Then
+                        ' Find runs to the end of the document. A hit starting at or past
+                        ' rngFind's end stops the loop.
+                        If rngFound.Start >= intRngEnd Then
                             Exit Do
                         End If
                         lstExceptRng.Add(rngFound.Duplicate)
@@ -566,7 +566,7 @@ Partial Public Class dlgCheckDocWordsS
 
                         Dim rngHit As Word.Range
                         rngFound = Win.Selection.Range
-                        If rngFound.Start > intRngEnd Then
+                        If rngFound.Start >= intRngEnd Then
                             Exit Do
                         End If
 
