@@ -128,9 +128,9 @@ Public Class dlgExMsgBox
         End If
         ' Runs after the shift above, so a lone button 1 ends at 436.
         If cmdButton2.Enabled = False Then
-            cmdButton1.Location = New Point(cmdButton2.Location.X, cmdButton2.Location.Y)
-
             Me.Width = Me.Width - (cmdButton2.Location.X - cmdButton1.Location.X)
+
+            cmdButton1.Location = New Point(cmdButton2.Location.X, cmdButton2.Location.Y)
         End If
 
         Dim sizeText As SizeF
