@@ -9,6 +9,9 @@ Partial Class frmContext
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing AndAlso cmn IsNot Nothing Then
+                cmn.Dispose()
+            End If
         Finally
             MyBase.Dispose(disposing)
         End Try
