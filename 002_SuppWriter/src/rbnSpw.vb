@@ -176,7 +176,12 @@ Public Class rbnSpw
             Exit Sub
         End If
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = Nothing
+        Try
+            wordWindow = myAddin.Application.ActiveDocument.ActiveWindow
+        Catch ex As Exception
+            wordWindow = Nothing
+        End Try
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -316,6 +321,9 @@ Public Class rbnSpw
                 dc_total.AddWarn("", "", "（文書内）", DataCheckWarn.CHECK_TYPE.Others, DataCheckWarn.MEDIUM_TYPE.Both, DataCheckWarn.WARN_TYPE.Others, orgWord, key, Nothing, False)
             Next
 
+        Catch
+            m_cmtCtr.RemoveTargetContent(wordWindow, "TEMP_ID")
+            Throw
         Finally
             ' The wait form is closed before the result dialog is shown, so the two never overlap.
             wait.Close()
@@ -389,6 +397,9 @@ Public Class rbnSpw
                 dc_total.AddWarn("", "", "", DataCheckWarn.CHECK_TYPE.Others, DataCheckWarn.MEDIUM_TYPE.Both, DataCheckWarn.WARN_TYPE.Others, orgWord, key, Nothing, False)
             Next
 
+        Catch
+            m_cmtCtr.RemoveTargetContent(wordWindow, "TEMP_ID")
+            Throw
         Finally
             wait.Close()
 
