@@ -51,6 +51,17 @@ Public Class rbnSpw
 
     End Sub
 
+    ' Word raises an error for ActiveDocument when no document is open, so Nothing is returned then
+    ' and the ribbon's handlers end without doing anything.
+    Private Shared Function GetActiveDocumentWindow(ByVal app As Word.Application) As Word.Window
+        Try
+            Return app.ActiveDocument.ActiveWindow
+
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+
 #Region "ヘルプ"
 
     Private Sub cmdAbout_Click(sender As Object, e As RibbonControlEventArgs) Handles cmdAbout.Click
@@ -176,12 +187,7 @@ Public Class rbnSpw
             Exit Sub
         End If
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = Nothing
-        Try
-            wordWindow = myAddin.Application.ActiveDocument.ActiveWindow
-        Catch ex As Exception
-            wordWindow = Nothing
-        End Try
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -210,7 +216,7 @@ Public Class rbnSpw
     Private m_dlgSrcCtr As dlgSearchContract = Nothing
     Private Sub cmdSearchContract_Click(sender As Object, e As RibbonControlEventArgs) Handles cmdSearchContract.Click
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWin As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWin As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWin Is Nothing Then Exit Sub
         ' The search dialog is modeless and single-instance. While it is open, a click only brings
         ' it to the front.
@@ -242,7 +248,7 @@ Public Class rbnSpw
     Private m_cmtCtr As clsPatStoryW_BL.CommentEtcControl = New CommentEtcControl()
     Private Sub CheckDocWords()
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -284,7 +290,7 @@ Public Class rbnSpw
     End Sub
     Private Sub CheckSynonym()
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -361,7 +367,7 @@ Public Class rbnSpw
     End Sub
     Private Sub CheckAntonym()
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -435,7 +441,7 @@ Public Class rbnSpw
 #End Region
     Private Sub ConfigSampleWord()
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -456,7 +462,7 @@ Public Class rbnSpw
     End Sub
     Private Sub SupportInput()
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
@@ -517,7 +523,7 @@ Public Class rbnSpw
 #End Region
     Private Sub cmdSynonymEtcSetup_Click(sender As Object, e As RibbonControlEventArgs) Handles cmdSynonymEtcSetup.Click
         Dim myAddin As ThisAddIn_Spw = Globals.ThisAddIn_Spw
-        Dim wordWindow As Word.Window = myAddin.Application.ActiveDocument.ActiveWindow
+        Dim wordWindow As Word.Window = GetActiveDocumentWindow(myAddin.Application)
         If wordWindow Is Nothing Then
             Exit Sub
         End If
