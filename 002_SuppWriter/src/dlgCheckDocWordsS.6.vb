@@ -634,6 +634,7 @@ Partial Public Class dlgCheckDocWordsS
     End Sub
 
     Private Sub mdc_FormClosing(ByVal sender As Object, ByVal e As System.EventArgs)
+        RemoveHandler m_doc.Shutdown, AddressOf doc_Shutdown
         ' User settings are saved before the form info is removed; a failure in Remove is
         ' swallowed so closing goes on.
         clsUtil.SaveAppUserPara(m_htParaUser)
@@ -645,7 +646,7 @@ Partial Public Class dlgCheckDocWordsS
         End Try
     End Sub
 
-    Private Sub doc_Shutdown()
+    Private Sub doc_Shutdown(ByVal sender As Object, ByVal e As System.EventArgs)
         m_mdc.Close()
     End Sub
 
