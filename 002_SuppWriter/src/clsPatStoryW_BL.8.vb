@@ -547,6 +547,7 @@ Partial Public Class clsPatStoryW_BL
                                                 If imgw.PixelFormat = Imaging.PixelFormat.Format1bppIndexed Then
                                                     ' 画像ファイルがモノクロの場合
                                                     Using msTemp = clsPatStory_Common_BL.ConvImageTo1bbpIndexed(img2, 0.6)
+                                                        msTemp.Position = 0
                                                         Using bmpTemp As New Bitmap(msTemp)
                                                             bmpTemp.Save(filePathImg, System.Drawing.Imaging.ImageFormat.Png)
                                                         End Using

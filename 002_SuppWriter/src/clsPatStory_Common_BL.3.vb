@@ -482,6 +482,8 @@ Partial Public Class clsPatStory_Common_BL
 
         Dim tmpFile As New clsUtil.TempFile("", False)
 
+        ' The conversions return their stream positioned at its end.
+        mem.Position = 0
         ' The bitmap is decoded only to read its pixel format and, for 1bpp images, to re-save
         ' them. mem must hold a readable image, or the constructor throws.
         Using bmp As New System.Drawing.Bitmap(mem)
