@@ -1,4 +1,0 @@
-Partial Public Class clsDocText
-  Inherits System.Windows.Forms.Form
-
-End Class
