@@ -415,7 +415,7 @@ Partial Public Class clsPatStory2_BL
 
 					If blnSampleSignForFig Then
 						sgword = New clsPatStory_Common_BL.SignWord("", strSign)
-						'図符号サンプリング時は同一だが関連タスク対応
+						'図符号サンプリング時は同一だが元の符号として記録する
 						sgword.OriginalSignList.Add(strSign)
 						sgword.OriginalTextList.Add(strSign)
 
@@ -428,7 +428,7 @@ Partial Public Class clsPatStory2_BL
 						If lstHyphenSign.Count > 1 Then
 							For Each sgw As String In lstHyphenSign
 								Dim sgword2 As New clsPatStory_Common_BL.SignWord("", sgw)
-								'図符号サンプリング時は同一だが関連タスク対応
+								'図符号サンプリング時は同一だが元の符号として記録する
 								sgword2.OriginalSignList.Add(sgw)
 								sgword2.OriginalTextList.Add(sgw)
 
@@ -551,7 +551,6 @@ Partial Public Class clsPatStory2_BL
 			End Get
 		End Property
 
-		'' 関連タスク #6706
 		''' <summary>
 		''' 該請求項に既存のエラーがある場合にTRUEを返す
 		''' </summary>

@@ -30,7 +30,7 @@ Partial Public Class clsPatStory_Common_BL
             Dim strPat As String
             Dim strYearFormat As String
             Dim strPattern As String
-            '2015/02/03 タスクNo.822 欧州出願の番号のみで、先頭に"EPA"が付いていない為、追加 ------------------ START
+            '2015/02/03 欧州出願の番号のみで、先頭に"EPA"が付いていない為、追加 ------------------ START
             Const DOC_NO_EXACT_PATTERN = "^\s*((特|実)(願|開|公|表)(S|H)?(\d+)\-|(米国特許出願公開|国際公開|特再WO|特WO|WO|再表)(\d+)(\-|/)|(米国特許|欧州特許出願公開|欧州特許|英国特許出願公開|英国特許|西独国特許出願公開|独国特許出願公開|西独国特許出願公告|独国特許発明|西独国特許|仏国特許発明|仏国特許出願公開|仏国実用新案証特許発明|仏国実用新案証公開|仏国追加特許発明|仏国追加特許公開|仏国追加実用新案証特許|仏国追加実用新案公開|特許特|特許|登録実用新案|実用新案登録|登実登|登実|実新登|実登)?(\-)?)*(\d+)\s*$"
 
             ' The code below reads match groups by number (2 to 7, 9 and 11), so DOC_NO_PATTERN
@@ -43,7 +43,7 @@ Partial Public Class clsPatStory_Common_BL
             Else
                 strPattern = DOC_NO_PATTERN
             End If
-            '2015/02/03 タスクNo.822 欧州出願の番号のみで、先頭に"EPA"が付いていない為、追加 ------------------ E N D
+            '2015/02/03 欧州出願の番号のみで、先頭に"EPA"が付いていない為、追加 ------------------ E N D
 
 
             Dim mPatMatchNo As Match
@@ -320,7 +320,7 @@ Partial Public Class clsPatStory_Common_BL
 
                                 '特許と実用の何れかが不明の場合対応・・・2011/7/15
                                 strAssort = "U"
-                                ' 2017/6/21 フランス国P換算番号対応_ No.1317 仏国追加証の一部のKEYは -> 「Y」から「U」に変換 '
+                                ' 2017/6/21 フランス国P換算番号対応_ 仏国追加証の一部のKEYは -> 「Y」から「U」に変換 '
                             End If
                             '2011/5/30 ドキュメントID生成不具合対応 MOD-START
 
