@@ -162,8 +162,8 @@ Partial Public Class clsPatStoryW_BL
                 Using xTempFolderForRotate As New clsUtil.TempFolder
 
                     Dim pd As String = IO.Path.Combine(xTempFolderForRotate.CurrentPath, "WorkForExHtml.docx")
-                    Dim xx As Microsoft.Office.Interop.Word.Document = GetWorkDocForHtml(xApp, pd)
-                    Dim win2 As Microsoft.Office.Interop.Word.Window = xx.ActiveWindow
+                    Dim docWork As Microsoft.Office.Interop.Word.Document = GetWorkDocForHtml(xApp, pd)
+                    Dim win2 As Microsoft.Office.Interop.Word.Window = docWork.ActiveWindow
 
                     Dim ssWork2 = New WordWindow(WordHanleUtility.GetHandleByWordWindow(win2))
 
@@ -177,7 +177,7 @@ Partial Public Class clsPatStoryW_BL
                         For Each IdjustPicKey In xSHpos.Keys
 
                             Dim img As Microsoft.Office.Interop.Word.InlineShape = xSHpos(IdjustPicKey)
-                            Dim RotateFlip = NeedPicRotation(img, xx)
+                            Dim RotateFlip = NeedPicRotation(img, docWork)
                             ' Only shapes that need a rotate or flip are recorded. A missing key
                             ' means the image is copied unchanged.
                             If RotateFlip <> System.Drawing.RotateFlipType.RotateNoneFlipNone Then
@@ -188,8 +188,8 @@ Partial Public Class clsPatStoryW_BL
 
                     Finally
                         xWait.Close()
-                        If xx IsNot Nothing Then
-                            xx.Close(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
+                        If docWork IsNot Nothing Then
+                            docWork.Close(Microsoft.Office.Interop.Word.WdSaveOptions.wdDoNotSaveChanges)
                         End If
                     End Try
 
@@ -388,11 +388,11 @@ Partial Public Class clsPatStoryW_BL
                     End If
 
                     ' 書式を反映しないテキストでマーキングした箇所を検索する
-                    Dim sksk As String = clsUtil.GetStringFormat("@@@IMG_NO_FMT@@{0}@@IMG_NO_FMT@@@", vbLf)
+                    Dim strMarkerText As String = clsUtil.GetStringFormat("@@@IMG_NO_FMT@@{0}@@IMG_NO_FMT@@@", vbLf)
 
-                    Dim lss As String() = Split(sksk, vbLf)
+                    Dim astrMarkerParts As String() = Split(strMarkerText, vbLf)
 
-                    Dim sptag As String = GetTextPtnInTag(lss(0), "(<[^>]+>)*") & "(<[^>]+>)*(?<MARK_IDX>\d+)(<[^>]+>)*" & GetTextPtnInTag(lss(1), "(<[^>]+>)*")
+                    Dim sptag As String = GetTextPtnInTag(astrMarkerParts(0), "(<[^>]+>)*") & "(<[^>]+>)*(?<MARK_IDX>\d+)(<[^>]+>)*" & GetTextPtnInTag(astrMarkerParts(1), "(<[^>]+>)*")
                     Dim xDict As New Dictionary(Of String, Integer)
 
 
@@ -410,7 +410,7 @@ Partial Public Class clsPatStoryW_BL
                     '不要 画像表示ユニットを削除する
                     For Each str As String In xDict.Keys
 
-                        Dim c As Boolean = True
+                        Dim blnRemoveMarker As Boolean = True
                         Dim idx As Integer = xDict(str)
                         ' If a picture's shape was deleted, the marker alone becomes the <img>
                         ' tag. For an OLE index, the marker and Word's following <img> are
@@ -418,18 +418,18 @@ Partial Public Class clsPatStoryW_BL
                         If xImageTags.ContainsKey(idx) Then
                             Dim f = xImageTags(idx)
 
-                            Dim sss = Regex.Escape(str)
+                            Dim strMarkerPtn = Regex.Escape(str)
 
                             Dim needSearch As Boolean = (xSHpos.ContainsKey(idx) = False)
                             If needSearch Then
 
-                                sss = sss & "(\s|<[^>]+>)*?(?<OLD_TAG><img\s[^>]+>)"
+                                strMarkerPtn = strMarkerPtn & "(\s|<[^>]+>)*?(?<OLD_TAG><img\s[^>]+>)"
 
                             End If
-                            Dim m As Match = Regex.Match("" & html, sss)
+                            Dim m As Match = Regex.Match("" & html, strMarkerPtn)
                             If m.Success Then
 
-                                Dim rsYk As String = m.Value
+                                Dim strMatched As String = m.Value
                                 If needSearch Then
                                     Dim oldImgTag As String = m.Groups("OLD_TAG").Value
                                     Dim ptnSrcCap As String = "src=[""']?(?<OLD_SRC>[^\s""']+)[""']?"
@@ -447,11 +447,11 @@ Partial Public Class clsPatStoryW_BL
 
                                 Dim v As String = strImgDirName & "/" & f
                                 Dim y As String = "<img src=" & """" & v & """" & ">"
-                                html = Replace(html, rsYk, y)
-                                c = False
+                                html = Replace(html, strMatched, y)
+                                blnRemoveMarker = False
                             End If
                         End If
-                        If c Then
+                        If blnRemoveMarker Then
                             html = Replace(html, str, "")
                         End If
                     Next

@@ -186,7 +186,7 @@ Partial Public Class clsPatStoryW_BL
         ''' needs a width above zero.
         ''' </summary>
         Public Function GetEllipsisDisplayName(ByVal intMaxWidth As Integer, ByVal fnt As Font, Optional ByVal blnShowFileNameOnly As Boolean = True) As String
-            Dim intNumPart As String = ""
+            Dim strNumPart As String = ""
             Dim strExt As String = Path.GetExtension(m_strDisplayName)
             Dim mtch As Match
 
@@ -201,20 +201,20 @@ Partial Public Class clsPatStoryW_BL
             ' Otherwise the first run of digits followed by the extension is kept, so "図面12.png"
             ' keeps "12.png". With no digits, only the extension is kept.
             If Regex.IsMatch(strExt & "", "\d+$") Then
-                intNumPart = strExt
+                strNumPart = strExt
             Else
                 mtch = Regex.Match(strNonNumExt & "", "\d*" & Regex.Escape(strExt))
                 If mtch.Success Then
-                    intNumPart = "" & mtch.Value
+                    strNumPart = "" & mtch.Value
                 End If
             End If
 
             Dim strNameOnly As String = strNonNumExt
-            If intNumPart <> "" Then
-                strNameOnly = Regex.Replace(strNameOnly, Regex.Escape(intNumPart) & "$", "")
+            If strNumPart <> "" Then
+                strNameOnly = Regex.Replace(strNameOnly, Regex.Escape(strNumPart) & "$", "")
             End If
 
-            Dim strRet As String = strNameOnly & intNumPart
+            Dim strRet As String = strNameOnly & strNumPart
             ' The bitmap only supplies a Graphics for MeasureString, and its size does not limit
             ' the measured width.
             Using bmp As New Bitmap(intMaxWidth * 2, 100)
@@ -227,7 +227,7 @@ Partial Public Class clsPatStoryW_BL
                     Else
                         strRet = Left(strNameOnly, strNameOnly.Length - i) & "..."
                     End If
-                    strRet &= intNumPart
+                    strRet &= strNumPart
                     Using g As Graphics = Graphics.FromImage(bmp)
                         Dim sizText As SizeF = g.MeasureString(strRet, fnt)
                         ' Rounded up so a fractional overflow counts as too wide.
@@ -299,13 +299,13 @@ Partial Public Class clsPatStoryW_BL
         ''' default, gives an empty No.
         ''' </summary>
         Private Sub GetImageNo(ByVal strFile As String)
-            Dim intImgNo As String = ""
+            Dim strImgNo As String = ""
             Dim mtchNo As Match
             mtchNo = Regex.Match(Path.GetFileNameWithoutExtension(strFile) & "", "\d+[A-Za-zＡ-Ｚａ-ｚ\d\.．\(（\)）\-‐－―ーｰ]*$")
             If mtchNo.Success Then
-                intImgNo = clsUtil.ConvNarrowChar(Regex.Replace(mtchNo.Value & "", "[\-‐－―ーｰ]", "－"))
+                strImgNo = clsUtil.ConvNarrowChar(Regex.Replace(mtchNo.Value & "", "[\-‐－―ーｰ]", "－"))
             End If
-            Me.No = intImgNo
+            Me.No = strImgNo
         End Sub
 
         Public Sub RotateImage(ByVal rot As clsPatStory_Common_BL.IMAGE_ROTATION)

@@ -380,29 +380,29 @@ Partial Public Class clsPatStory_Common_BL
     End Function
 
     ''' <summary>
-    ''' The wrap width (aee) of RemoveIntervalNewLine; aef keeps line lengths near it, the same
+    ''' The wrap width (Width) of RemoveIntervalNewLine; IsNearWidth keeps line lengths near it, the same
     ''' range as its near-width case (width - 3 to width + 7).
     ''' </summary>
-    Friend Class bj
-        Public aee As Integer
+    Friend Class NearWidthFilter
+        Public Width As Integer
 
-        Public Function aef(ByVal kv As KeyValuePair(Of Integer, Integer)) As Boolean
-            Return kv.Key >= aee - 3 AndAlso kv.Key < aee + 8
+        Public Function IsNearWidth(ByVal kv As KeyValuePair(Of Integer, Integer)) As Boolean
+            Return kv.Key >= Width - 3 AndAlso kv.Key < Width + 8
         End Function
     End Class
 
     ''' <summary>Line count of a (length, count) pair.</summary>
-    Private Shared Function kp(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
+    Private Shared Function LineCountOf(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
         Return kv.Value
     End Function
 
     ''' <summary>Line length of a (length, count) pair.</summary>
-    Private Shared Function kq(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
+    Private Shared Function LineLengthOf(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
         Return kv.Key
     End Function
 
     ''' <summary>Line count of a (length, count) pair.</summary>
-    Private Shared Function kr(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
+    Private Shared Function LineCountToSum(ByVal kv As KeyValuePair(Of Integer, Integer)) As Integer
         Return kv.Value
     End Function
 
@@ -415,7 +415,7 @@ Partial Public Class clsPatStory_Common_BL
     Public Shared Function RemoveIntervalNewLine(ByVal strText As String,
                                                  Optional ByVal blnIsClaim As Boolean = False) As String
 
-        Dim intWidth As New bj
+        Dim objNearWidth As New NearWidthFilter
         Dim strLines As String()
         Dim blnIsNewLine As Boolean
         Dim blnIsContinuation As Boolean
@@ -469,18 +469,18 @@ Partial Public Class clsPatStory_Common_BL
             Return strText
         End If
 
-        Dim KV As System.Collections.Generic.KeyValuePair(Of Integer, Integer) = dicLen.OrderByDescending(AddressOf kp).ThenByDescending(AddressOf kq).FirstOrDefault
+        Dim KV As System.Collections.Generic.KeyValuePair(Of Integer, Integer) = dicLen.OrderByDescending(AddressOf LineCountOf).ThenByDescending(AddressOf LineLengthOf).FirstOrDefault
 
-        intWidth.aee = KV.Key
+        objNearWidth.Width = KV.Key
 
         '2015.07.01   50～90
-        If intWidth.aee < 50 OrElse intWidth.aee > 90 Then
+        If objNearWidth.Width < 50 OrElse objNearWidth.Width > 90 Then
             Return strText
         End If
 
         ' Without 【要約】 the text must also pass this count check, or it is returned unchanged.
         If InStr(strText, "【要約】") = 0 Then
-            intLines = (From l In dicLen Where intWidth.aef(l) Select kr(l)).Sum
+            intLines = (From l In dicLen Where objNearWidth.IsNearWidth(l) Select LineCountToSum(l)).Sum
             If intLines * 2 <= dicLen.Count Then
                 Return strText
             End If
@@ -560,7 +560,7 @@ Partial Public Class clsPatStory_Common_BL
                         Select Case True
                             ' Short line: more than 3 below the width, e.g. under 77 when the
                             ' width is 80.
-                            Case intLenTmp < intWidth.aee - 3
+                            Case intLenTmp < objNearWidth.Width - 3
                                 '################ 折り返し幅より短い場合
 
                                 If Regex.IsMatch("" & strTmp, "[、､，,]\s*$") AndAlso blnIsClaim Then
@@ -579,7 +579,7 @@ Partial Public Class clsPatStory_Common_BL
                                         Dim m As Match = Regex.Match("" & strNextTmp, "^(.[\)）\]］」』]|[\(（\[［「『]+((?<VAL>.{1,3})[\)）\]］」』])?|[^\d][．\.]|.[。｡、､，,])")
                                         If m.Success Then
                                             If "" & m.Groups("VAL").Value = "" OrElse clsUtil.LenB(m.Groups("VAL").Value) <= 3 Then
-                                                If intLenTmp + clsUtil.LenB("" & m.Value) >= intWidth.aee - 1 Then
+                                                If intLenTmp + clsUtil.LenB("" & m.Value) >= objNearWidth.Width - 1 Then
                                                     blnIsNewLine = False
                                                 End If
                                             End If
@@ -589,13 +589,13 @@ Partial Public Class clsPatStory_Common_BL
 
                             ' Near-width line: e.g. 77 to 87 when the width is 80. Longer
                             ' lines match no case and keep the break.
-                            Case intLenTmp < intWidth.aee + 8
+                            Case intLenTmp < objNearWidth.Width + 8
 
                                 ' An indented line followed by an unindented, nearly full line
                                 ' is taken as a wrapped paragraph start.
                                 If Regex.IsMatch("" & strTmp, "^\s") AndAlso Not Regex.IsMatch("" & strNextTmp, "^\s") Then
 
-                                    If intLenEnt >= intWidth.aee - 5 OrElse Regex.IsMatch("" & strNextTmp, "[。｡]\s*$") Then
+                                    If intLenEnt >= objNearWidth.Width - 5 OrElse Regex.IsMatch("" & strNextTmp, "[。｡]\s*$") Then
                                         blnIsNewLine = False
                                         Exit Select
                                     End If

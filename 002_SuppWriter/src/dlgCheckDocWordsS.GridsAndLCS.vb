@@ -674,8 +674,8 @@ Partial Public Class dlgCheckDocWordsS
     Private Function GetCompressedPos(achr() As Char, aintPos() As Integer) As Integer()
         Dim strRegBasePat As String = ""
         Dim strTarget As String = New String(achr)
-        Dim intBuildin As Integer = 0
-        Dim mClan As Match = Nothing
+        Dim intCutOffset As Integer = 0
+        Dim mtcLast As Match = Nothing
 
         ' 基本となる正規表現を作成する
         For Each intPos As Integer In aintPos
@@ -702,26 +702,26 @@ Partial Public Class dlgCheckDocWordsS
             ' a later start, so the loop ends on the right-most start where the characters still
             ' occur in order; the lazy gaps keep each hit compact.
             strTmp = Mid(strTmp, mtcCur.Index + 2)
-            If mClan IsNot Nothing Then
+            If mtcLast IsNot Nothing Then
                 ' The offset counts the characters already cut off, so group indexes in the last,
                 ' shorter text map back to 1-based positions in the whole word. For "ABAB" with
                 ' positions {1,2}, the hits start at 0 and then at 1 in "BAB", giving {3,4}.
-                intBuildin += mClan.Index + 1
+                intCutOffset += mtcLast.Index + 1
             End If
 
-            mClan = mtcCur
+            mtcLast = mtcCur
         Loop
 
-        If mClan Is Nothing Then
+        If mtcLast Is Nothing Then
             ' With no hit the positions are returned unchanged.
             Return aintPos
         End If
 
         Dim lstAdjResult As New List(Of Integer)
 
-        For i As Integer = 1 To mClan.Groups.Count - 1
-            Dim gTmp As Group = mClan.Groups(i)
-            lstAdjResult.Add(gTmp.Index + intBuildin + 1)
+        For i As Integer = 1 To mtcLast.Groups.Count - 1
+            Dim gTmp As Group = mtcLast.Groups(i)
+            lstAdjResult.Add(gTmp.Index + intCutOffset + 1)
         Next
 
         Return lstAdjResult.ToArray
