@@ -297,13 +297,10 @@ Partial Public Class clsPatStory_Common_BL
 
         Private Function GetKeyWordPtn(ByVal strKeyWords As String) As String
             Dim tmpStr As String
-            Dim tmpAry() As String
             tmpStr = "" & clsUtil.TrimMultiLine(strKeyWords)
             ' Every run of whitespace, including tabs and line breaks, becomes a single vbLf. For
             ' example, "a  b" followed by a tab and "c" gives "a", "b" and "c" joined by vbLf.
             tmpStr = System.Text.RegularExpressions.Regex.Replace(tmpStr, "\s+", vbLf)
-            tmpAry = Split(tmpStr, vbLf)
-            tmpStr = Join(tmpAry, vbLf)
             Return tmpStr
         End Function
 

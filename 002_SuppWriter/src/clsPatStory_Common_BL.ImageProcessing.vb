@@ -332,9 +332,7 @@ Partial Public Class clsPatStory_Common_BL
 
             ' The bounds are inclusive, hence the +1 on width and height.
             rectBase = New Rectangle(intLeftColumn, intHedderRow, intRightColumn - intLeftColumn + 1, intFooterRow - intHedderRow + 1)
-            Dim bmpNew As Bitmap = CType(bmpBack.Clone(rectBase, Imaging.PixelFormat.Format24bppRgb), Bitmap)
-
-            Return bmpNew
+            Return bmpBack.Clone(rectBase, Imaging.PixelFormat.Format24bppRgb)
         End Using
 
     End Function

@@ -317,7 +317,7 @@ Public Class dlgSelectE_WordsW
                 If strWord = "" Then .Cells(COL_ADD.Index).Value = False
 
                 'ひとつでも追加対象があるかをチェック
-                blnResult = CBool(blnResult) OrElse CBool(.Cells(COL_ADD.Index).Value)
+                blnResult = blnResult OrElse CBool(.Cells(COL_ADD.Index).Value)
             End With
         Next r
 
