@@ -88,7 +88,7 @@ Partial Public Class clsDocText
                         For Each objIShape In objIShapes
                             ' Type 1 is an embedded OLE object in Word's inline shape types.
                             ' Pictures and other shapes are left alone.
-                            If objIShape.Type = 1 Then
+                            If objIShape.Type = Word.WdInlineShapeType.wdInlineShapeEmbeddedOLEObject Then
                                 intOleId += 1
                                 objIRange = objIShape.Range
                                 Dim sngWidth As Single = objIShape.Width
@@ -101,7 +101,7 @@ Partial Public Class clsDocText
 
                                 dicSiz.Add(intOleId, New Drawing.Size(intWidth, intHeight))
 
-                                objIRange.Collapse(1)
+                                objIRange.Collapse(Word.WdCollapseDirection.wdCollapseStart)
                                 objIRange.Text = clsUtil.GetStringFormat(OLE_MARK_FMT, intOleId.ToString)
                                 clsUtil.MRComObject(objIRange)
                             End If
@@ -135,12 +135,12 @@ Partial Public Class clsDocText
 
                             ' FileFormat 12 is .docx, a zip package whose relationships and
                             ' document.xml can be read directly.
-                            objDocTemp.SaveAs(FileName:=strTempDoc2, FileFormat:=CInt(12))
+                            objDocTemp.SaveAs(FileName:=strTempDoc2, FileFormat:=Word.WdSaveFormat.wdFormatXMLDocument)
 
                             Application.DoEvents()
 
-                            ' Close(0) discards changes. The file was already saved just above.
-                            objDocTemp.Close(0)
+                            ' wdDoNotSaveChanges discards changes. The file was already saved just above.
+                            objDocTemp.Close(Word.WdSaveOptions.wdDoNotSaveChanges)
                             blnDocTempOpen = False
 
                             objSelectionTemp.Select()
@@ -241,7 +241,7 @@ Partial Public Class clsDocText
                             ' the HTML keeps the marker text in their place.
                             For intIdx As Integer = objIShapes.Count To 1 Step -1
                                 objIShape = objIShapes.Item(intIdx)
-                                If objIShape.Type = 1 Then
+                                If objIShape.Type = Word.WdInlineShapeType.wdInlineShapeEmbeddedOLEObject Then
                                     objIShape.Delete()
                                 End If
 
@@ -257,7 +257,7 @@ Partial Public Class clsDocText
 
                     strNo = "8"
                     ' FileFormat 8 is Word's HTML format.
-                    objDoc.SaveAs(FileName:=m_strHtmlFile, FileFormat:=CInt(8))
+                    objDoc.SaveAs(FileName:=m_strHtmlFile, FileFormat:=Word.WdSaveFormat.wdFormatHTML)
 
                     Application.DoEvents()
 
@@ -292,7 +292,7 @@ Partial Public Class clsDocText
                         clsUtil.MRComObject(objWindow)
                         If blnDocTempOpen Then
                             Try
-                                objDocTemp.Close(0)
+                                objDocTemp.Close(Word.WdSaveOptions.wdDoNotSaveChanges)
 
                             Catch ex As Exception
                                 blnIsErr = True

@@ -179,7 +179,7 @@ Partial Public Class clsDocText
         resCheck = CheckImageNo(strImgNoConv, strMsg, "図番号")
         ' Warn-level numbers are still stored. Only Err stops the image from being added.
         If resCheck <> IMAGE_NO_CHECK_LEVEL.Err Then
-            Dim imgInfo As New ImageInfo(IMAGE_TYPE.Figure, tempFile, ImageInfo.IMAGE_FORMAT_TYPE.Auto, 70, m_blnConvImageFormat)
+            Dim imgInfo As New ImageInfo(IMAGE_TYPE.Figure, tempFile, ImageInfo.IMAGE_FORMAT_TYPE.Auto, ImageInfo.DEFAULT_LUMINANCE_CUT_OFF, m_blnConvImageFormat)
 
             m_lstImgFigure.Add(New DocDataImage(strImgNo, imgInfo))
             'メッセージログ追加
@@ -190,7 +190,7 @@ Partial Public Class clsDocText
                     Dim sizeOriginal As Size = psi.OriginalImageSize
                     ' The pixel figures appear only in the message text. This code does not
                     ' compare sizes.
-                    m_dtc.AddWarn("FIGURE", "FIGURE" & vbTab & strImgNo, strKeyShort, DataCheckWarn.CHECK_TYPE.Limit, DataCheckWarn.MEDIUM_TYPE.Both, DataCheckWarn.WARN_TYPE.RepoSizeOverAlert, clsUtil.GetStringFormat("画像サイズが規定の{0}×{1}ピクセルを超えている（{2}×{3}）ため、画像を縮小して読み込みます。", (2677).ToString, (4015).ToString, sizeOriginal.Width.ToString, sizeOriginal.Height.ToString))
+                    m_dtc.AddWarn("FIGURE", "FIGURE" & vbTab & strImgNo, strKeyShort, DataCheckWarn.CHECK_TYPE.Limit, DataCheckWarn.MEDIUM_TYPE.Both, DataCheckWarn.WARN_TYPE.RepoSizeOverAlert, clsUtil.GetStringFormat("画像サイズが規定の{0}×{1}ピクセルを超えている（{2}×{3}）ため、画像を縮小して読み込みます。", IMAGE_MAX_WIDTH.ToString, IMAGE_MAX_HEIGHT.ToString, sizeOriginal.Width.ToString, sizeOriginal.Height.ToString))
                 End If
 
             End If
@@ -233,7 +233,7 @@ Partial Public Class clsDocText
         strKeyShort = "【" & Microsoft.VisualBasic.Left(strKeyShort, 1) & strImgNo & "】"
 
         If resCheck <> IMAGE_NO_CHECK_LEVEL.Err Then
-            Dim imgInfo As New ImageInfo(ConvTableEtcToImageType(CType(intID, TABLE_ETC)), tempFile, ImageInfo.IMAGE_FORMAT_TYPE.Auto, 70, m_blnConvImageFormat)
+            Dim imgInfo As New ImageInfo(ConvTableEtcToImageType(CType(intID, TABLE_ETC)), tempFile, ImageInfo.IMAGE_FORMAT_TYPE.Auto, ImageInfo.DEFAULT_LUMINANCE_CUT_OFF, m_blnConvImageFormat)
 
             ' The list stores strImgNo, not strImgNoConv.
             m_lstImgTableEtc.Add(New DocDataImage(strDoc, intID, strImgNo, imgInfo))
@@ -246,7 +246,7 @@ Partial Public Class clsDocText
                     m_dtc.AddWarn(strDoc, "TABLE_ETC" & vbTab & intID.ToString & vbTab & strImgNo, _
                     strKeyShort, DataCheckWarn.CHECK_TYPE.Limit, DataCheckWarn.MEDIUM_TYPE.Both, DataCheckWarn.WARN_TYPE.RepoSizeOverAlert, _
                     clsUtil.GetStringFormat("画像サイズが規定の{0}×{1}ピクセルを超えている（{2}×{3}）ため、画像を縮小して読み込みます。", _
-                                    (2677).ToString, (4015).ToString, sizeOriginal.Width.ToString, sizeOriginal.Height.ToString))
+                                    IMAGE_MAX_WIDTH.ToString, IMAGE_MAX_HEIGHT.ToString, sizeOriginal.Width.ToString, sizeOriginal.Height.ToString))
                 End If
             End If
 

@@ -340,7 +340,7 @@ Partial Public Class clsDocText
 
     Private Sub GetImageListOnXML(ByVal doc As HtmlDocument)
         Dim intID As Integer = 0
-        Dim intSize As Integer = Math.Max(4015, 2677)
+        Dim intSize As Integer = Math.Max(clsPatStory_Common_BL.IMAGE_MAX_HEIGHT, clsPatStory_Common_BL.IMAGE_MAX_WIDTH)
         Dim dicGotFile As New Dictionary(Of String, List(Of TempFile))
         Dim dicGotImage As New Dictionary(Of String, String)
         Dim dicGotPi As New Dictionary(Of String, PSDocImage)

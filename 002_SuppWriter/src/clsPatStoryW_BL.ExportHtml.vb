@@ -500,7 +500,7 @@ Partial Public Class clsPatStoryW_BL
                                 Dim sz = img1.Size
                                 ' At 400 dpi, 2677 x 4015 pixels is about 170 x 255 mm. Larger
                                 ' images are offered for shrinking.
-                                If sz.Width > 2677 OrElse sz.Height > 4015 Then
+                                If sz.Width > clsPatStory_Common_BL.IMAGE_MAX_WIDTH OrElse sz.Height > clsPatStory_Common_BL.IMAGE_MAX_HEIGHT Then
                                     fileNeedImgTuning.Add(f)
                                 End If
 
@@ -531,11 +531,11 @@ Partial Public Class clsPatStoryW_BL
                                 ' source file locked. This lets the original path be overwritten.
                                 System.IO.File.Copy(filePathImg, fp, True)
                                 Using imgw As New Bitmap(fp)
-                                    Using img2 = clsPatStory_Common_BL.ShrinkImage(imgw, 2677, 4015)
+                                    Using img2 = clsPatStory_Common_BL.ShrinkImage(imgw, clsPatStory_Common_BL.IMAGE_MAX_WIDTH, clsPatStory_Common_BL.IMAGE_MAX_HEIGHT)
                                         Select Case extName
                                             Case ".jpg", ".jpeg"
                                                 'グレースケール変換（JPEG系）
-                                                Using msTemp = clsPatStory_Common_BL.ConvImageToGrayScale(img2, 95, 400, 400)
+                                                Using msTemp = clsPatStory_Common_BL.ConvImageToGrayScale(img2, clsPatStory_Common_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, 400, 400)
                                                     Using fs As New IO.FileStream(filePathImg, IO.FileMode.Create)
                                                         msTemp.WriteTo(fs)
                                                     End Using

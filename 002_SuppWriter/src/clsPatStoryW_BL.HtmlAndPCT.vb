@@ -42,7 +42,7 @@ Partial Public Class clsPatStoryW_BL
                     Case ".jpg", ".jpeg"
                         ' Rotated JPEGs are re-encoded through ConvImageToGrayScale, keeping the
                         ' source resolution.
-                        Using ms As MemoryStream = clsPatStory_Common_BL.ConvImageToGrayScale(bmp, 95, CInt(bmp.HorizontalResolution), CInt(bmp.VerticalResolution))
+                        Using ms As MemoryStream = clsPatStory_Common_BL.ConvImageToGrayScale(bmp, clsPatStory_Common_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, CInt(bmp.HorizontalResolution), CInt(bmp.VerticalResolution))
                             Using fs As IO.FileStream = New IO.FileStream(strNewFile, IO.FileMode.Create)
                                 ms.WriteTo(fs)
                             End Using

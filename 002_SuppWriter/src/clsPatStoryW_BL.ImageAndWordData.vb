@@ -284,9 +284,9 @@ Partial Public Class clsPatStoryW_BL
                 bmpOrg2.Save(m_tmpBase.FileName, System.Drawing.Imaging.ImageFormat.Png)
 
                 'グレースケールに変換
-                Dim tmpDoc As clsUtil.TempFile = clsPatStory_Common_BL.SaveTempImage(clsPatStory_Common_BL.ConvImageToGrayScale(bmpOrg2, 95, CInt(bmpOrg.HorizontalResolution), CInt(bmpOrg.VerticalResolution)))
+                Dim tmpDoc As clsUtil.TempFile = clsPatStory_Common_BL.SaveTempImage(clsPatStory_Common_BL.ConvImageToGrayScale(bmpOrg2, clsPatStory_Common_BL.IMAGE_DEFAULT_LEVEL_GRAYSCALE, CInt(bmpOrg.HorizontalResolution), CInt(bmpOrg.VerticalResolution)))
 
-                m_img = New clsPatStory_DocCommon.ImageInfo(clsPatStory_Common_BL.IMAGE_TYPE.Unknown, tmpDoc, clsPatStory_DocCommon.ImageInfo.IMAGE_FORMAT_TYPE.Auto, 70, True)
+                m_img = New clsPatStory_DocCommon.ImageInfo(clsPatStory_Common_BL.IMAGE_TYPE.Unknown, tmpDoc, clsPatStory_DocCommon.ImageInfo.IMAGE_FORMAT_TYPE.Auto, clsPatStory_DocCommon.ImageInfo.DEFAULT_LUMINANCE_CUT_OFF, True)
             End Using
 
         End Sub

@@ -507,7 +507,7 @@ Partial Public Class clsPatStory_Common_BL
     ''' <param name="intDpiY">Dpi</param>
     ''' <returns>MemoryStream</returns>
     ''' <remarks></remarks>
-    Public Shared Function ConvImageToGrayScale(ByVal bmp As Bitmap, Optional ByVal intQualityLevel As Integer = 95, Optional ByVal intDpiX As Integer = 96, Optional ByVal intDpiY As Integer = 96) As MemoryStream
+    Public Shared Function ConvImageToGrayScale(ByVal bmp As Bitmap, Optional ByVal intQualityLevel As Integer = IMAGE_DEFAULT_LEVEL_GRAYSCALE, Optional ByVal intDpiX As Integer = 96, Optional ByVal intDpiY As Integer = 96) As MemoryStream
 
         Dim i, j, intLocation, intNewWidth As Integer
         Dim msImageGS As New MemoryStream

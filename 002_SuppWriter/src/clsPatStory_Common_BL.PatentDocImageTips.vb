@@ -326,10 +326,10 @@ Partial Public Class clsPatStory_Common_BL
                 Using imgTmp As New Bitmap(Me.m_tmpImage.FileName)
                     m_sizImage = imgTmp.Size
                     If imgTmp.Width > DOC_IMAGE_MAX_WIDTH Then
-                        dblRatioW = CType(640, Double) / imgTmp.Width
+                        dblRatioW = DOC_IMAGE_MAX_WIDTH / imgTmp.Width
                     End If
                     If imgTmp.Height > DOC_IMAGE_MAX_HEIGHT Then
-                        dblRatioH = CType(960, Double) / imgTmp.Height
+                        dblRatioH = DOC_IMAGE_MAX_HEIGHT / imgTmp.Height
                     End If
                 End Using
 

@@ -460,7 +460,7 @@ Public Class dlgBatchCheckResultW
                 ' Each wrap width is 4 less than its column, leaving WARN_ROW_CELL_MARGIN of 2
                 ' inside each border. On portrait A4 with the 59 margins, the message column is
                 ' 709 - 290 = 419 wide and wraps at 415.
-                m_wpd = New WarnPrintData(intWidthNo - 4, intWidthId - 4, intWidthMsg - 4, fnt, e.Graphics)
+                m_wpd = New WarnPrintData(intWidthNo - WARN_ROW_CELL_MARGIN2, intWidthId - WARN_ROW_CELL_MARGIN2, intWidthMsg - WARN_ROW_CELL_MARGIN2, fnt, e.Graphics)
                 For i As Integer = 0 To dgvMsg.Rows.Count - 1
                     Dim rowDG As DataGridViewRow = dgvMsg.Rows(i)
                     If CBool(rowDG.Cells(DGV_CHECK.Index).Value) Then
@@ -629,7 +629,7 @@ Public Class dlgBatchCheckResultW
         With pdcWarn
             .DocumentName = "警告メッセージリスト"
             ' Margins are in hundredths of an inch, so 59 is about 15 mm on each side.
-            .DefaultPageSettings.Margins = New Margins(59, 59, 59, 59)
+            .DefaultPageSettings.Margins = New Margins(clsPatStory_Common_BL.PRINT_MARGIN_INCH_BY_15MM, clsPatStory_Common_BL.PRINT_MARGIN_INCH_BY_15MM, clsPatStory_Common_BL.PRINT_MARGIN_INCH_BY_15MM, clsPatStory_Common_BL.PRINT_MARGIN_INCH_BY_15MM)
             ' The first A4 size the printer offers becomes the default; if it offers none, or no
             ' printer is installed (PaperSizes would throw), the default paper stays.
             If .PrinterSettings.IsValid Then
