@@ -1,159 +1,159 @@
 Partial Public Class clsPatStory2_BL
     Partial Public Class ClaimCheck
 
-        Partial Friend Class af
-            Public aan As ClaimCheck
-            Public aal As String
+        Partial Friend Class DependCheckScope
+            Public Owner As ClaimCheck
+            Public TargetWordWithAbove As String
 
-            Partial Friend Class ak
-                Public abg As ClaimDependInfo
+            Partial Friend Class CategoryClaimScope
+                Public Claim As ClaimDependInfo
 
-                Partial Friend Class al
-                    Public abh As String
-                    Public abi As af
-                    Public abj As ak
+                Partial Friend Class SubCategoryConflict
+                    Public SubCategory As String
+                    Public CheckScope As DependCheckScope
+                    Public CategoryScope As CategoryClaimScope
 
                     ''' <summary>
-                    ''' Copies only abh. abi and abj stay Nothing and must be set before abk is
-                    ''' called.
+                    ''' Copies only SubCategory. CheckScope and CategoryScope stay Nothing and must be set
+                    ''' before IsConflictingDirectParent is called.
                     ''' </summary>
-                    Public Sub New(ByVal other As al)
+                    Public Sub New(ByVal other As SubCategoryConflict)
                         If Not other Is Nothing Then
-                            abh = other.abh
+                            SubCategory = other.SubCategory
                         End If
                     End Sub
 
                     ''' <summary>
-                    ''' True when claim c is a direct parent of abj.abg and its category conflicts.
-                    ''' With no abh, the whole category is compared. Otherwise abh is tested as a
-                    ''' subcategory. VB's = treats a Nothing abh as "", so it takes the first
-                    ''' branch.
+                    ''' True when claim c is a direct parent of CategoryScope.Claim and its category
+                    ''' conflicts. With no SubCategory, the whole category is compared. Otherwise SubCategory
+                    ''' is tested as a subcategory. VB's = treats a Nothing SubCategory as "", so it takes the
+                    ''' first branch.
                     ''' </summary>
-                    Public Function abk(ByVal c As Integer) As Boolean
-                        If Me.abj.abg.ParentList.Exists(Function(x1 As ClaimDependInfo.PARENT_CLAIM_INFO) _
+                    Public Function IsConflictingDirectParent(ByVal c As Integer) As Boolean
+                        If Me.CategoryScope.Claim.ParentList.Exists(Function(x1 As ClaimDependInfo.PARENT_CLAIM_INFO) _
                             x1.ClaimNo = c AndAlso x1.IsDirectOwner) AndAlso
-                            Me.abi.aan.m_lstClaimDependInfo.Exists(Function(x As ClaimDependInfo) _
-                                x.ClaimNo = c AndAlso (abh = "" AndAlso Not Me.abj.abg.IsSameCategory(x) OrElse _
-                                abh <> "" AndAlso Not ClaimDependInfo.IsSameSubCategory(abh, x.Category))) Then
+                            Me.CheckScope.Owner.m_lstClaimDependInfo.Exists(Function(x As ClaimDependInfo) _
+                                x.ClaimNo = c AndAlso (SubCategory = "" AndAlso Not Me.CategoryScope.Claim.IsSameCategory(x) OrElse _
+                                SubCategory <> "" AndAlso Not ClaimDependInfo.IsSameSubCategory(SubCategory, x.Category))) Then
                             Return True
                         End If
                         Return False
                     End Function
 
-                    Friend Class am
-                        Public abl As Integer
-                        Public abm As al
+                    Friend Class ParentCandidate
+                        Public ParentClaimNo As Integer
+                        Public Conflict As SubCategoryConflict
 
-                        Public Function abn(ByVal x1 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
-                            Return x1.ClaimNo = abl AndAlso x1.IsDirectOwner
+                        Public Function IsDirectParentEntry(ByVal x1 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
+                            Return x1.ClaimNo = ParentClaimNo AndAlso x1.IsDirectOwner
                         End Function
 
                         ''' <summary>
-                        ''' The same category test as the second condition in abk, for use as a
-                        ''' named predicate.
+                        ''' The same category test as the second condition in IsConflictingDirectParent, for use
+                        ''' as a named predicate.
                         ''' </summary>
-                        Public Function abo(ByVal x As ClaimDependInfo) As Boolean
-                            If x.ClaimNo = abl AndAlso (abm.abh = "" AndAlso Not abm.abj.abg.IsSameCategory(x) OrElse _
-                                abm.abh <> "" AndAlso Not ClaimDependInfo.IsSameSubCategory(abm.abh, x.Category)) Then
+                        Public Function IsConflictingClaim(ByVal x As ClaimDependInfo) As Boolean
+                            If x.ClaimNo = ParentClaimNo AndAlso (Conflict.SubCategory = "" AndAlso Not Conflict.CategoryScope.Claim.IsSameCategory(x) OrElse _
+                                Conflict.SubCategory <> "" AndAlso Not ClaimDependInfo.IsSameSubCategory(Conflict.SubCategory, x.Category)) Then
                                 Return True
                             End If
                             Return False
                         End Function
                     End Class
 
-                    Friend Class an
-                        Public abp As Integer
+                    Friend Class ClaimNoMatch
+                        Public ClaimNo As Integer
 
-                        Public Sub New(ByVal other As an)
+                        Public Sub New(ByVal other As ClaimNoMatch)
                             If Not other Is Nothing Then
-                                abp = other.abp
+                                ClaimNo = other.ClaimNo
                             End If
                         End Sub
 
-                        Public Function abq(ByVal x As ClaimDependInfo) As Boolean
-                            Return x.ClaimNo = abp
+                        Public Function HasClaimNo(ByVal x As ClaimDependInfo) As Boolean
+                            Return x.ClaimNo = ClaimNo
                         End Function
                     End Class
 
                 End Class
             End Class
 
-            Friend Class ao
-                Public abr As ClaimDependInfo
+            Friend Class CategoryTextMatch
+                Public ReferenceClaim As ClaimDependInfo
 
                 ''' <summary>
                 ''' Exact string equality of Category, which is stricter than the IsSameCategory
                 ''' test used elsewhere.
                 ''' </summary>
-                Public Function abs(ByVal x As ClaimDependInfo) As Boolean
-                    Return x.Category = Me.abr.Category
+                Public Function HasSameCategoryText(ByVal x As ClaimDependInfo) As Boolean
+                    Return x.Category = Me.ReferenceClaim.Category
                 End Function
             End Class
 
-            Friend Class ap
-                Public abt As ClaimDependInfo
-                Public abu As af
+            Friend Class ParentCategoryConflict
+                Public Claim As ClaimDependInfo
+                Public CheckScope As DependCheckScope
 
-                Public Sub New(ByVal other As ap)
+                Public Sub New(ByVal other As ParentCategoryConflict)
                     If Not other Is Nothing Then
-                        abt = other.abt
+                        Claim = other.Claim
                     End If
                 End Sub
 
                 ''' <summary>
                 ''' A parent counts only when it is a direct owner and the claim with that number
-                ''' has a category different from abt.
+                ''' has a category different from Claim.
                 ''' </summary>
-                Public Function abv(ByVal x1 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
-                    If x1.IsDirectOwner AndAlso Me.abu.aan.m_lstClaimDependInfo.Exists(Function(x2 As ClaimDependInfo) _
-                            x2.ClaimNo = x1.ClaimNo AndAlso Not Me.abt.IsSameCategory(x2)) Then
+                Public Function IsConflictingDirectParent(ByVal x1 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
+                    If x1.IsDirectOwner AndAlso Me.CheckScope.Owner.m_lstClaimDependInfo.Exists(Function(x2 As ClaimDependInfo) _
+                            x2.ClaimNo = x1.ClaimNo AndAlso Not Me.Claim.IsSameCategory(x2)) Then
                         Return True
                     End If
                     Return False
                 End Function
 
-                Friend Class aq
-                    Public abw As ClaimDependInfo.PARENT_CLAIM_INFO
-                    Public abx As ap
+                Friend Class ParentEntryScope
+                    Public ParentEntry As ClaimDependInfo.PARENT_CLAIM_INFO
+                    Public Conflict As ParentCategoryConflict
 
-                    Public Function aby(ByVal x2 As ClaimDependInfo) As Boolean
-                        Return x2.ClaimNo = Me.abw.ClaimNo AndAlso Not Me.abx.abt.IsSameCategory(x2)
+                    Public Function IsConflictingParentClaim(ByVal x2 As ClaimDependInfo) As Boolean
+                        Return x2.ClaimNo = Me.ParentEntry.ClaimNo AndAlso Not Me.Conflict.Claim.IsSameCategory(x2)
                     End Function
                 End Class
 
             End Class
 
-            Friend Class ar
-                Public abz As ClaimDependInfo
+            Friend Class AboveWordPropagation
+                Public Claim As ClaimDependInfo
 
-                Public Sub New(ByVal other As ar)
+                Public Sub New(ByVal other As AboveWordPropagation)
                     If Not other Is Nothing Then
-                        abz = other.abz
+                        Claim = other.Claim
                     End If
                 End Sub
 
-                Public Function aca(ByVal x As clsPatStory_Common_BL.ClaimWords) As Boolean
-                    Return x.ClaimNo = Me.abz.ClaimNo
+                Public Function HasSameClaimNo(ByVal x As clsPatStory_Common_BL.ClaimWords) As Boolean
+                    Return x.ClaimNo = Me.Claim.ClaimNo
                 End Function
 
-                Friend Class at
-                    Public acb As Integer
+                Friend Class ParentClaimScope
+                    Public ParentClaimNo As Integer
 
-                    Public Sub New(ByVal other As at)
+                    Public Sub New(ByVal other As ParentClaimScope)
                         If Not other Is Nothing Then
-                            acb = other.acb
+                            ParentClaimNo = other.ParentClaimNo
                         End If
                     End Sub
 
-                    Public Function acc(ByVal x As ClaimDependInfo) As Boolean
-                        Return x.ClaimNo = acb
+                    Public Function HasParentClaimNo(ByVal x As ClaimDependInfo) As Boolean
+                        Return x.ClaimNo = ParentClaimNo
                     End Function
 
-                    Friend Class au
-                        Public acd As AboveWord
+                    Friend Class PropagatedWordMatch
+                        Public PropagatedWord As AboveWord
 
-                        Public Function ace(ByVal x As AboveWord) As Boolean
-                            Return x.TargetClaimNo = acd.TargetClaimNo AndAlso x.TargetWordWithAbove = acd.TargetWordWithAbove
+                        Public Function IsSameAboveWord(ByVal x As AboveWord) As Boolean
+                            Return x.TargetClaimNo = PropagatedWord.TargetClaimNo AndAlso x.TargetWordWithAbove = PropagatedWord.TargetWordWithAbove
                         End Function
                     End Class
 
@@ -161,120 +161,120 @@ Partial Public Class clsPatStory2_BL
 
             End Class
 
-            Friend Class av
-                Public acf As ClaimDependInfo
-                Public acg As Integer
-                Public ach As List(Of Integer)
-                Public aci As af
+            Friend Class WordClaimScope
+                Public Claim As ClaimDependInfo
+                Public ClaimNo As Integer
+                Public ClaimNoList As List(Of Integer)
+                Public CheckScope As DependCheckScope
 
                 ''' <summary>
-                ''' ach is a List, so the copy shares the same list object with other.
+                ''' ClaimNoList is a List, so the copy shares the same list object with other.
                 ''' </summary>
-                Public Sub New(ByVal other As av)
+                Public Sub New(ByVal other As WordClaimScope)
                     If Not other Is Nothing Then
-                        acf = other.acf
-                        acg = other.acg
-                        ach = other.ach
+                        Claim = other.Claim
+                        ClaimNo = other.ClaimNo
+                        ClaimNoList = other.ClaimNoList
                     End If
                 End Sub
 
-                Public Function acj(ByVal x As AboveWord) As Boolean
-                    Return x.TargetWordWithAbove = aci.aal
+                Public Function HasTargetWordWithAbove(ByVal x As AboveWord) As Boolean
+                    Return x.TargetWordWithAbove = CheckScope.TargetWordWithAbove
                 End Function
-                Public Function ack(ByVal x1 As ClaimDependInfo) As Boolean
+                Public Function IsDirectChild(ByVal x1 As ClaimDependInfo) As Boolean
                     Return x1.ParentList.Exists(Function(x2 As ClaimDependInfo.PARENT_CLAIM_INFO) _
-                                x2.ClaimNo = Me.acg AndAlso x2.IsDirectOwner)
+                                x2.ClaimNo = Me.ClaimNo AndAlso x2.IsDirectOwner)
                 End Function
 
-                Public Function acl(ByVal x2 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
-                    Return x2.ClaimNo = Me.acg AndAlso x2.IsDirectOwner
+                Public Function IsDirectParentEntry(ByVal x2 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
+                    Return x2.ClaimNo = Me.ClaimNo AndAlso x2.IsDirectOwner
                 End Function
 
-                Private Shared Function jq(ByVal c As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
+                Private Shared Function IsDirect(ByVal c As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
                     Return c.IsDirectOwner
                 End Function
 
                 ''' <summary>
-                ''' True when c1 is among acf's parents and c1 itself has two or more parents that
-                ''' pass jq. "Not Count &lt;= 1" means Count &gt;= 2.
+                ''' True when c1 is among Claim's parents and c1 itself has two or more parents that
+                ''' pass IsDirect. "Not Count &lt;= 1" means Count &gt;= 2.
                 ''' </summary>
-                Public Function acm(ByVal c1 As ClaimDependInfo) As Boolean
-                    If Me.acf.ParentList.Exists(Function(x As ClaimDependInfo.PARENT_CLAIM_INFO) x.ClaimNo = c1.ClaimNo) AndAlso
-                                Not (From c As ClaimDependInfo.PARENT_CLAIM_INFO In c1.ParentList Where jq(c)).Count <= 1 Then
+                Public Function IsMultiClaimParent(ByVal c1 As ClaimDependInfo) As Boolean
+                    If Me.Claim.ParentList.Exists(Function(x As ClaimDependInfo.PARENT_CLAIM_INFO) x.ClaimNo = c1.ClaimNo) AndAlso
+                                Not (From c As ClaimDependInfo.PARENT_CLAIM_INFO In c1.ParentList Where IsDirect(c)).Count <= 1 Then
                         Return True
                     End If
                     Return False
                 End Function
 
-                Friend Class aw
-                    Public acn As AboveWord
-                    Public aco As af
-                    Public acp As av
+                Friend Class CheckedWordMatch
+                    Public CheckedWord As AboveWord
+                    Public CheckScope As DependCheckScope
+                    Public WordScope As WordClaimScope
 
-                    Public Sub New(ByVal other As aw)
+                    Public Sub New(ByVal other As CheckedWordMatch)
                         If Not other Is Nothing Then
-                            acn = other.acn
+                            CheckedWord = other.CheckedWord
                         End If
                     End Sub
 
-                    Public Function acq(ByVal x As String) As Boolean
-                        Return clsPatStory_Common_BL.IsMatchWord(acn.TargetWord, x, aco.aan.m_pmp)
+                    Public Function MatchesTargetWord(ByVal x As String) As Boolean
+                        Return clsPatStory_Common_BL.IsMatchWord(CheckedWord.TargetWord, x, CheckScope.Owner.m_pmp)
                     End Function
                     ''' <summary>
-                    ''' Only claims numbered below acn's claim are searched, and only words not yet
-                    ''' marked Found.
+                    ''' Only claims numbered below CheckedWord's claim are searched, and only words not
+                    ''' yet marked Found.
                     ''' </summary>
-                    Public Function acr(ByVal x As AboveWord) As Boolean
-                        Return x.TargetClaimNo < Me.acn.TargetClaimNo AndAlso Not x.Found _
-                            AndAlso clsPatStory_Common_BL.IsMatchWord(Me.acn.TargetWord, x.TargetWord, Me.aco.aan.m_pmp)
+                    Public Function IsEarlierUnfoundMatch(ByVal x As AboveWord) As Boolean
+                        Return x.TargetClaimNo < Me.CheckedWord.TargetClaimNo AndAlso Not x.Found _
+                            AndAlso clsPatStory_Common_BL.IsMatchWord(Me.CheckedWord.TargetWord, x.TargetWord, Me.CheckScope.Owner.m_pmp)
                     End Function
 
                     ''' <summary>
-                    ''' Unlike acr, this compares against acp.acg and requires the target claim to
-                    ''' be somewhere in acf's parent list, whether direct or not.
+                    ''' Unlike IsEarlierUnfoundMatch, this compares against WordScope.ClaimNo and requires the
+                    ''' target claim to be somewhere in WordScope.Claim's parent list, whether direct or not.
                     ''' </summary>
-                    Public Function acs(ByVal x1 As AboveWord) As Boolean
-                        If x1.TargetClaimNo < Me.acp.acg AndAlso _
-                                clsPatStory_Common_BL.IsMatchWord(acn.TargetWord, x1.TargetWord, aco.aan.m_pmp) AndAlso
-                                acp.acf.ParentList.Exists(Function(x2 As ClaimDependInfo.PARENT_CLAIM_INFO) x2.ClaimNo = x1.TargetClaimNo) Then
+                    Public Function IsParentClaimMatch(ByVal x1 As AboveWord) As Boolean
+                        If x1.TargetClaimNo < Me.WordScope.ClaimNo AndAlso _
+                                clsPatStory_Common_BL.IsMatchWord(CheckedWord.TargetWord, x1.TargetWord, CheckScope.Owner.m_pmp) AndAlso
+                                WordScope.Claim.ParentList.Exists(Function(x2 As ClaimDependInfo.PARENT_CLAIM_INFO) x2.ClaimNo = x1.TargetClaimNo) Then
                             Return True
                         End If
                         Return False
                     End Function
 
-                    Friend Class ax
-                        Public act As AboveWord
-                        Public acu As aw
+                    Friend Class CandidateWordScope
+                        Public CandidateWord As AboveWord
+                        Public WordMatch As CheckedWordMatch
 
-                        Public Function acv(ByVal x2 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
-                            Return x2.ClaimNo = Me.act.TargetClaimNo
+                        Public Function IsCandidateTargetClaim(ByVal x2 As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
+                            Return x2.ClaimNo = Me.CandidateWord.TargetClaimNo
                         End Function
 
                     End Class
 
                 End Class
 
-                Friend Class ay
-                    Public acw As AboveWord
-                    Public acx As av
+                Friend Class AboveWordResolution
+                    Public CheckedWord As AboveWord
+                    Public WordScope As WordClaimScope
 
-                    Public Sub New(ByVal other As ay)
+                    Public Sub New(ByVal other As AboveWordResolution)
                         If Not other Is Nothing Then
-                            acw = other.acw
+                            CheckedWord = other.CheckedWord
                         End If
                     End Sub
 
-                    Public Function acy(ByVal x As KeyValuePair(Of String, Boolean)) As Boolean
-                        Return x.Key = Me.acw.TargetWordWithAbove
+                    Public Function IsCachedEntry(ByVal x As KeyValuePair(Of String, Boolean)) As Boolean
+                        Return x.Key = Me.CheckedWord.TargetWordWithAbove
                     End Function
                     ''' <summary>
-                    ''' Looks at other claims listed in ach, skipping acg itself, that already
-                    ''' resolved the same word-with-prefix.
+                    ''' Looks at other claims listed in WordScope.ClaimNoList, skipping WordScope.ClaimNo
+                    ''' itself, that already resolved the same word-with-prefix.
                     ''' </summary>
-                    Public Function acz(ByVal x1 As ClaimDependInfo) As Boolean
-                        If x1.ClaimNo <> Me.acx.acg AndAlso Me.acx.ach.Exists(Function(x2 As Integer) x2 = x1.ClaimNo) AndAlso
+                    Public Function IsResolvedInOtherClaim(ByVal x1 As ClaimDependInfo) As Boolean
+                        If x1.ClaimNo <> Me.WordScope.ClaimNo AndAlso Me.WordScope.ClaimNoList.Exists(Function(x2 As Integer) x2 = x1.ClaimNo) AndAlso
                             x1.AboveWordList.Exists(Function(x3 As AboveWord)
-                                                        Return x3.Found AndAlso x3.TargetWordWithAbove = Me.acw.TargetWordWithAbove
+                                                        Return x3.Found AndAlso x3.TargetWordWithAbove = Me.CheckedWord.TargetWordWithAbove
                                                     End Function) Then
                             Return True
                         End If
@@ -284,89 +284,89 @@ Partial Public Class clsPatStory2_BL
                     ''' Finds an earlier claim that still holds the same word for the same target
                     ''' claim unresolved.
                     ''' </summary>
-                    Public Function ada(ByVal c As ClaimDependInfo) As Boolean
-                        If c.ClaimNo < Me.acw.TargetClaimNo AndAlso
-                                    c.AboveWordList.Exists(Function(x As AboveWord) adb(x)) Then
+                    Public Function HasEarlierUnresolved(ByVal c As ClaimDependInfo) As Boolean
+                        If c.ClaimNo < Me.CheckedWord.TargetClaimNo AndAlso
+                                    c.AboveWordList.Exists(Function(x As AboveWord) IsSameUnresolvedWord(x)) Then
                             Return True
                         End If
                         Return False
                     End Function
 
-                    Public Function adb(ByVal x As AboveWord) As Boolean
-                        Return x.TargetClaimNo = Me.acw.TargetClaimNo AndAlso
-                            x.TargetWordWithAbove = Me.acw.TargetWordWithAbove AndAlso Not x.Found
+                    Public Function IsSameUnresolvedWord(ByVal x As AboveWord) As Boolean
+                        Return x.TargetClaimNo = Me.CheckedWord.TargetClaimNo AndAlso
+                            x.TargetWordWithAbove = Me.CheckedWord.TargetWordWithAbove AndAlso Not x.Found
                     End Function
 
-                    Friend Class az
-                        Public adc As ClaimDependInfo
-                        Public ade As ay
+                    Friend Class OtherClaimScope
+                        Public OtherClaim As ClaimDependInfo
+                        Public Resolution As AboveWordResolution
 
-                        Public Function adf(ByVal x2 As Integer) As Boolean
-                            Return x2 = Me.adc.ClaimNo
+                        Public Function IsOtherClaimNo(ByVal x2 As Integer) As Boolean
+                            Return x2 = Me.OtherClaim.ClaimNo
                         End Function
-                        Public Function adg(ByVal x3 As AboveWord) As Boolean
-                            Return x3.Found AndAlso x3.TargetWordWithAbove = Me.ade.acw.TargetWordWithAbove
+                        Public Function IsResolvedSameWord(ByVal x3 As AboveWord) As Boolean
+                            Return x3.Found AndAlso x3.TargetWordWithAbove = Me.Resolution.CheckedWord.TargetWordWithAbove
                         End Function
                     End Class
-                    Friend Class ba
-                        Public adh As String
-                        Public adi As af
-                        Public adj As ay
+                    Friend Class WordPatternMatch
+                        Public WordPattern As String
+                        Public CheckScope As DependCheckScope
+                        Public Resolution As AboveWordResolution
 
                         ''' <summary>
-                        ''' IsMatchWord gets its arguments in the reverse order from acq: the
-                        ''' candidate comes first and the target word second.
+                        ''' IsMatchWord gets its arguments in the reverse order from MatchesTargetWord:
+                        ''' the candidate comes first and the target word second.
                         ''' </summary>
-                        Public Function adk(ByVal x As String) As Boolean
-                            Return Me.adi.aan.CompareWordPattern(Me.adh, x) _
-                                    OrElse clsPatStory_Common_BL.IsMatchWord(x, Me.adj.acw.TargetWord, Me.adi.aan.m_pmp)
+                        Public Function MatchesWord(ByVal x As String) As Boolean
+                            Return Me.CheckScope.Owner.CompareWordPattern(Me.WordPattern, x) _
+                                    OrElse clsPatStory_Common_BL.IsMatchWord(x, Me.Resolution.CheckedWord.TargetWord, Me.CheckScope.Owner.m_pmp)
                         End Function
                     End Class
                 End Class
 
-                Friend Class bb
+                Friend Class ClaimParentMatch
 
-                    Public adl As ClaimDependInfo
+                    Public Claim As ClaimDependInfo
 
-                    Public Function adm(ByVal x As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
-                        Return x.ClaimNo = Me.adl.ClaimNo
+                    Public Function HasSameClaimNo(ByVal x As ClaimDependInfo.PARENT_CLAIM_INFO) As Boolean
+                        Return x.ClaimNo = Me.Claim.ClaimNo
                     End Function
 
                 End Class
 
             End Class
 
-            Friend Class bc
-                Public adn As Integer
-                Public ado As String
+            Friend Class SubCategoryTextMatch
+                Public ClaimNo As Integer
+                Public TargetText As String
 
-                Public Sub New(ByVal other As bc)
+                Public Sub New(ByVal other As SubCategoryTextMatch)
                     If Not other Is Nothing Then
-                        adn = other.adn
-                        ado = other.ado
+                        ClaimNo = other.ClaimNo
+                        TargetText = other.TargetText
                     End If
                 End Sub
 
-                Public Function adp(ByVal x As ClaimDependInfo) As Boolean
-                    Return x.ClaimNo = Me.adn
+                Public Function HasClaimNo(ByVal x As ClaimDependInfo) As Boolean
+                    Return x.ClaimNo = Me.ClaimNo
                 End Function
 
                 ''' <summary>
-                ''' InStr is 1-based and returns 0 when ado does not occur. An empty ado returns 1
-                ''' and so matches every subcategory.
+                ''' InStr is 1-based and returns 0 when TargetText does not occur. An empty TargetText
+                ''' returns 1 and so matches every subcategory.
                 ''' </summary>
-                Public Function adq(ByVal x As ClaimSubCategoryInfo) As Boolean
-                    Return InStr(x.SubCategory, Me.ado) > 0
+                Public Function ContainsTargetText(ByVal x As ClaimSubCategoryInfo) As Boolean
+                    Return InStr(x.SubCategory, Me.TargetText) > 0
                 End Function
             End Class
 
 
         End Class
 
-        Friend Class bd
-            Public ads As Integer
-            Public Function adt(ByVal x1 As ClaimDependInfo) As Boolean
-                Return x1.ClaimNo = ads
+        Friend Class ClaimNoPredicate
+            Public ClaimNo As Integer
+            Public Function HasClaimNo(ByVal x1 As ClaimDependInfo) As Boolean
+                Return x1.ClaimNo = ClaimNo
             End Function
         End Class
 
