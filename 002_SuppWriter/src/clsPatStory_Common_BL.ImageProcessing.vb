@@ -152,12 +152,7 @@ Partial Public Class clsPatStory_Common_BL
         Finally
 
             If bmpBase IsNot Nothing Then bmpBase.Dispose()
-            If strTargetText <> "" Then
-                Try
-                    File.Delete(strTargetText)
-                Catch
-                End Try
-            End If
+            clsUtil.DeleteFile(strTargetText, False)
 
         End Try
 
