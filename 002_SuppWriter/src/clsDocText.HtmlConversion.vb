@@ -86,7 +86,7 @@ Partial Public Class clsDocText
                         objIShapes = objContent.InlineShapes
                         Dim intOleId As Integer = 0
                         For Each objIShape In objIShapes
-                            ' Type 1 is an embedded OLE object in Word's inline shape types.
+                            ' Only embedded OLE objects are taken.
                             ' Pictures and other shapes are left alone.
                             If objIShape.Type = Word.WdInlineShapeType.wdInlineShapeEmbeddedOLEObject Then
                                 intOleId += 1
@@ -133,7 +133,7 @@ Partial Public Class clsDocText
                             objSelectionTemp2.Paste()
                             Application.DoEvents()
 
-                            ' FileFormat 12 is .docx, a zip package whose relationships and
+                            ' The .docx format is a zip package whose relationships and
                             ' document.xml can be read directly.
                             objDocTemp.SaveAs(FileName:=strTempDoc2, FileFormat:=Word.WdSaveFormat.wdFormatXMLDocument)
 
@@ -256,7 +256,6 @@ Partial Public Class clsDocText
                     Application.DoEvents()
 
                     strNo = "8"
-                    ' FileFormat 8 is Word's HTML format.
                     objDoc.SaveAs(FileName:=m_strHtmlFile, FileFormat:=Word.WdSaveFormat.wdFormatHTML)
 
                     Application.DoEvents()
