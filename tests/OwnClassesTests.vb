@@ -49,4 +49,19 @@ Public Class OwnClassesTests
         Assert.Equal("甲は、" & vbLf & "　乙に", clsUtil.TrimMultiLine(vbCrLf & "　 甲は、" & vbLf & "　乙に　" & vbCr & vbTab))
     End Sub
 
+    <Fact>
+    Public Sub IsBlackWhite_TellsLineDrawingFromGrayPhoto()
+        ' An Auto image format becomes Binary or GrayScale by this check.
+        Using bmpLine As New System.Drawing.Bitmap(40, 40), bmpGray As New System.Drawing.Bitmap(40, 40)
+            For x As Integer = 0 To 39
+                For y As Integer = 0 To 39
+                    bmpLine.SetPixel(x, y, If(x = y, System.Drawing.Color.Black, System.Drawing.Color.White))
+                    bmpGray.SetPixel(x, y, System.Drawing.Color.FromArgb(255, 60 + x * 3, 60 + x * 3, 60 + x * 3))
+                Next
+            Next
+            Assert.True(clsPatStory_Common_BL.IsBlackWhite(bmpLine))
+            Assert.False(clsPatStory_Common_BL.IsBlackWhite(bmpGray))
+        End Using
+    End Sub
+
 End Class

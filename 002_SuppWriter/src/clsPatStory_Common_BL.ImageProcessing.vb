@@ -795,8 +795,8 @@ Partial Public Class clsPatStory_Common_BL
 
             'bytTotalがbytImage.Lengthとなる
             Dim bytTotal As Integer = bytImage.Length
-            ' 配列内の 0 以上、255 以下、白の要素
-            Dim bytWhite As Integer = bytImage.Where(Function(bytValue As Byte) bytValue >= 0 AndAlso bytValue <= 255).Count()
+            ' 配列内の 0（黒）または 255（白）の要素
+            Dim bytWhite As Integer = bytImage.Where(Function(bytValue As Byte) bytValue = 0 OrElse bytValue = 255).Count()
             Return (bytWhite / bytTotal) > 0.85
         End Using
     End Function
